@@ -1,0 +1,28 @@
+Imports System.Threading.Tasks
+Imports MicroVK.Api.Ex.ApiClients
+Imports MicroVK.ApiTypes
+
+Namespace Api
+Partial Public Class Docs
+    Inherits VkClientBase
+
+    ''' <summary>
+    ''' Parameters go as name/value rows in a two-column array; here type is the only one.
+    ''' </summary>
+    Public Async Function GetUploadServer(type As String) As Task(Of UploadServer)
+        Return Await MicroVkApi.GetResponse(Of UploadServer)("docs.getWallUploadServer", New String(,) {{"type", type}}, False, 0)
+    End Function
+
+    Public Async Function GetWallUploadServer() As Task(Of UploadServer)
+        Return Await MicroVkApi.GetResponse(Of UploadServer)("docs.getWallUploadServer", Nothing, False, 0)
+    End Function
+
+    ''' <summary>
+    ''' Only file is URL-encoded; title and tags are sent as given and default to empty.
+    ''' </summary>
+    Public Async Function Save(file As String, Optional title As String = "", Optional tags As String = "") As Task(Of doc())
+        Return Await MicroVkApi.GetResponse(Of doc())("docs.save ", New String(,) {{"file", NetHelper.UrlEncode(file)}, {"title", title}, {"tags", tags}}, False, 0)
+    End Function
+
+End Class
+End Namespace

@@ -1,0 +1,116 @@
+Imports Newtonsoft.Json.Linq
+
+Namespace ApiTypes
+Public Class ServerUpdate
+    Public type As Api.Enums.LongPollEvent
+    Public flags As Api.Messages.MessageFlags
+    Public message_id As Integer
+    Public chat_id As Integer
+    Public user_id As Integer
+    Public text As String
+    Public platform_id As Integer
+    Public peer_id As Integer
+    Public count As Integer
+    Public timestamp As Integer
+    Public random_id As Integer
+    Public attachments As List(Of Api.Types.LPAttachment)
+    Public fwd As JToken
+    Public fwd_count As Integer
+    Public source_act As Api.Enums.ChatActions
+
+    ''' <summary>
+    ''' Parses one update array. Element 0 is the event code, and the meaning of later positions
+    ''' depends on it. Codes not listed set only type.
+    ''' </summary>
+    Public Sub New(_raw As JToken)
+        type = _raw(0)
+        Select Case type
+            Case Api.Enums.LongPollEvent.ResetMessageFlags
+                message_id = _raw(1)
+                flags = _raw(2)
+                ' The peer is optional for this event. Without it, user_id and chat_id stay 0.
+                If _raw.Count > 3 Then
+                    peer_id = _raw(3)
+                    user_id = ApiHelper.PeerIdToUserId(peer_id)
+                    chat_id = ApiHelper.PeerIdToChatId(peer_id)
+                End If
+                Exit Select
+            Case Api.Enums.LongPollEvent.NewMessage, Api.Enums.LongPollEvent.EditMessage
+                message_id = _raw(1)
+                flags = _raw(2)
+
+                peer_id = _raw(3)
+                user_id = ApiHelper.PeerIdToUserId(peer_id)
+                chat_id = ApiHelper.PeerIdToChatId(peer_id)
+
+                timestamp = _raw(4)
+                ' Decoding runs before the replacement, so an HTML-encoded <br> also becomes a
+                ' line break.
+                text = System.Net.WebUtility.HtmlDecode(_raw(5).ToString()).Replace("<br>", vbNewLine)
+
+                If _raw.Count > 6 Then
+                    attachments = New List(Of Api.Types.LPAttachment)()
+                    fwd = _raw(6)("fwd")
+
+                    ' Attachments come as paired keys. For example, attach1_type gives the type
+                    ' and attach1 gives the value.
+                    For Each i As JProperty In _raw(6).Children()
+                        Dim attachId As String = i.Name
+                        If attachId Like "attach*_type" Then
+                            Dim name = attachId.Replace("attach", "").Replace("_type", "")
+                            attachments.Add(New Api.Types.LPAttachment(i.Value.ToString(), _raw(6)("attach" + name).ToString()))
+                        ElseIf attachId.StartsWith("fwd_count", StringComparison.Ordinal) Then
+                            fwd_count = _raw(6)("fwd_count").ToInt
+                        ElseIf attachId = "source_act" Then
+                            ' An unknown name leaves source_act at 0.
+                            [Enum].TryParse(_raw(6)("source_act").ToString(), source_act)
+                        End If
+                    Next
+                End If
+
+                If _raw.Count > 7 Then
+                    random_id = _raw(7)
+                End If
+                ' Only incoming messages are reported to metrics. Edits share this branch, so they
+                ' are reported too.
+                If Not flags.HasFlag(Api.Messages.MessageFlags.Outbox) Then
+                    If chat_id > 0 Then
+                        MetricaManager.ReportEvent("message_chat_receive")
+                    Else
+                        MetricaManager.ReportEvent("message_receive")
+                    End If
+                End If
+                Exit Select
+            Case Api.Enums.LongPollEvent.ReadingAllIncomingMessages, Api.Enums.LongPollEvent.ReadAllOutgoingMessages
+                peer_id = _raw(1)
+                user_id = ApiHelper.PeerIdToUserId(peer_id)
+                chat_id = ApiHelper.PeerIdToChatId(peer_id)
+                message_id = _raw(2)
+                Exit Select
+            Case Api.Enums.LongPollEvent.FriendOnline, Api.Enums.LongPollEvent.FriendOffline
+                ' The raw id is negated, e.g. -123 becomes 123.
+                user_id = _raw(1) * -1
+                platform_id = _raw(2)
+                If type = Api.Enums.LongPollEvent.FriendOnline Then
+                    ' Parsing changes the stored online state, so building a ServerUpdate has side
+                    ' effects.
+                    UserManager.UpdateOnline(user_id, True)
+                ElseIf type = Api.Enums.LongPollEvent.FriendOffline Then
+                    UserManager.UpdateOnline(user_id, False)
+                End If
+                Exit Select
+            Case Api.Enums.LongPollEvent.UserTypesTextInDialog, Api.Enums.LongPollEvent.UserTypesTextInChat
+                ' Typing events read user and chat ids directly, without peer conversion.
+                user_id = _raw(1)
+                chat_id = _raw(2)
+            Case Api.Enums.LongPollEvent.UnreadCountChanged
+                count = _raw(1)
+                Return
+            Case Else
+                Return
+        End Select
+    End Sub
+
+
+End Class
+End Namespace

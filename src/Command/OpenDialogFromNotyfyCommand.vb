@@ -1,0 +1,31 @@
+Imports System.Windows
+Imports System.Windows.Input
+Imports MicroVK.types
+Imports MicroVK.Managers.MessagesManager
+
+Namespace Command
+Class OpenDialogFromNotyfyCommand
+    Implements ICommand
+
+    Public Event CanExecuteChanged(sender As Object, e As EventArgs) Implements ICommand.CanExecuteChanged
+    ''' <summary>
+    ''' Ignores any parameter that is not a Notification; otherwise opens that user's chat, then
+    ''' restores, shows and activates the main window.
+    ''' </summary>
+    Public Sub Execute(parameter As Object) Implements ICommand.Execute
+        Dim notifycation = TryCast(parameter, Notification)
+        If notifycation Is Nothing Then Return
+        OpenDialog(notifycation.user_id, notifycation.chat_id, "", "", 0)
+        ' Restore from minimized first, because Show and Activate alone leave the window's
+        ' minimized state as it is.
+        If MyWindow1.WindowState = WindowState.Minimized Then MyWindow1.WindowState = WindowState.Normal
+        MyWindow1.Show()
+        MyWindow1.Visibility = Visibility.Visible
+        MyWindow1.Activate()
+    End Sub
+    Public Function CanExecute(parameter As Object) As Boolean Implements ICommand.CanExecute
+        Return True
+    End Function
+End Class
+
+End Namespace

@@ -1,0 +1,90 @@
+Imports MicroVK.MyExtension
+Imports Newtonsoft.Json
+Imports SQLite
+Imports System
+
+''' <summary>
+''' One row per contact, keyed by Id. The SQLite-ignored arrays reach the database through the
+''' comma-separated string properties.
+''' </summary>
+Public Class NoticeSettings
+    <JsonProperty(PropertyName:="ignoreN"), Ignore> Public Property NotActiveNotifications As Integer()
+        Get
+            Return _notActiveNotifications1
+        End Get
+        Set(value As Integer())
+            ' Every 41 is stored as 40, so reading the array back never yields 41. A Nothing array
+            ' stays Nothing.
+            _notActiveNotifications1 = value?.Select(Function(i)
+                                                         If i = 41 Then
+                                                             i = 40
+                                                         End If
+                                                         Return i
+                                                     End Function).ToArray()
+        End Set
+    End Property
+
+    <JsonProperty(PropertyName:="favoriteN"), Ignore> Public Property ActiveNotifications As Integer()
+        Get
+            Return _activeNotifications1
+        End Get
+        Set(value As Integer())
+            ' The 41 to 40 mapping matches NotActiveNotifications.
+            _activeNotifications1 = value?.Select(Function(i)
+                                                      If i = 41 Then
+                                                          i = 40
+                                                      End If
+                                                      Return i
+                                                  End Function).ToArray()
+        End Set
+    End Property
+
+    Public Property Ignore As Boolean
+
+    Public Property Favorite As Boolean
+
+    <PrimaryKey> Public Property Id As String
+
+    Public Property ActiveString As String
+        Get
+            ' A zero becomes empty text. When it is leading, no comma is added, so {0,5,7} gives
+            ' "5,7". A zero after the first entry still leaves a comma, so {5,0} gives "5,". A
+            ' Nothing or empty array gives "".
+            Return If(ActiveNotifications?.Any(), ActiveNotifications?.Select(Function(i)
+                                                                                  If i = 0 Then
+                                                                                      Return ""
+                                                                                  End If
+                                                                                  Return i.ToString()
+                                                                              End Function)?.Aggregate(Function(i, i1) i & If(i.IsNullOrEmpty(), "", ",") & i1), "")
+        End Get
+        Set(value As String)
+            ' This assigns through ActiveNotifications, so values loaded from the database also
+            ' get the 41 to 40 mapping.
+            ActiveNotifications = value?.SplitEx(",").Select(Function(s) ToInt(s)).ToArray()
+        End Set
+    End Property
+
+    Public Property NotActiveString As String
+        Get
+            Return If(NotActiveNotifications?.Any(), NotActiveNotifications?.Select(Function(i)
+                                                                                        If i = 0 Then
+                                                                                            Return ""
+                                                                                        End If
+                                                                                        Return i.ToString()
+                                                                                    End Function)?.Aggregate(Function(i, i1) i & If(i.IsNullOrEmpty(), "", ",") & i1), "")
+        End Get
+        Set(value As String)
+            ' This assigns through NotActiveNotifications, so the same mapping applies on load.
+            NotActiveNotifications = value?.SplitEx(",").Select(Function(s) ToInt(s)).ToArray()
+        End Set
+    End Property
+
+    Public Property photo As String
+
+    Public Property first_name As String
+
+    Public Property last_name As String
+
+    Private _notActiveNotifications1() As Integer
+    Private _activeNotifications1() As Integer
+End Class

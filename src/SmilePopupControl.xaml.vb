@@ -1,0 +1,26 @@
+Imports System.Windows
+Imports System.Windows.Controls
+
+Public NotInheritable Class SmilePopupControl
+    Private _isInit As Boolean
+    Private Async Sub UserControl_Loaded(sender As Object, e As RoutedEventArgs)
+        ' Loaded can fire again each time the popup is shown; this flag keeps the tabs from being
+        ' added twice.
+        If _isInit Then Return
+        _isInit = True
+        Await OtherLib.SettingSystem.UpdateRecentSmiles()
+        If OtherLib.SettingSystem.RecentSmiles?.Count = 0 Then SmileTabControl.SelectedIndex = 1
+        'Иконки в панели
+        Dim myProduct As New ApiTypes.Product With {.type = "RecentSmiles"}
+        OtherLib.SettingSystem.RecentSmilesProducts = myProduct
+        SmileTabControl.Items.Add(OtherLib.SettingSystem.RecentSmilesProducts)
+        SmileTabControl.Items.Add(New ApiTypes.Product With {.type = "MicroVKSmiles"})
+        ' Store packs come after the two fixed tabs; a Nothing result leaves just those two.
+        Dim productList = Await Api.Ex.ApiClients.ApiClient.CurrentClient.Store.GetProducts()
+        If productList IsNot Nothing Then
+            For Each newItem In productList?.items
+                SmileTabControl.Items.Add(newItem)
+            Next
+        End If
+    End Sub
+End Class

@@ -1,0 +1,20 @@
+Imports Octokit
+
+Namespace Updater
+Public Class InnoSetup
+    Inherits Updater
+
+#Disable Warning CC0022 ' Should be disposed
+    Public Async Overrides Function Check(showUI As Boolean) As Task
+        Dim github = New GitHubClient(New ProductHeaderValue("MicroVK"))
+        Dim releases = Await github.Repository.Release.GetAll("Telvorio", "MicroVK")
+
+
+        ' Takes the first release returned; an empty list throws to the caller.
+        UpdateInfo = New UpdateInformation(releases(0))
+
+    End Function
+#Enable Warning CC0022 ' Should be disposed
+
+End Class
+End Namespace

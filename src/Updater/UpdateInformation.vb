@@ -1,0 +1,70 @@
+Imports System.Deployment.Application
+Imports Octokit
+
+
+Namespace Updater
+Public Class UpdateInformation
+
+    ''' <param name="updateCheckInfo">
+    ''' Used by ClickOnce
+    ''' </param>
+    Sub New(updateCheckInfo As UpdateCheckInfo)
+
+        If updateCheckInfo Is Nothing Then
+            Return
+        End If
+
+        ' Both flags must be set; an update that is not required leaves UpdateAvailable False.
+        UpdateAvailable = updateCheckInfo.UpdateAvailable And updateCheckInfo.IsUpdateRequired
+
+        If Not UpdateAvailable Then
+            Return
+        End If
+
+        UpdateSizeBytes = updateCheckInfo.UpdateSizeBytes
+        AvailableVersion = updateCheckInfo.AvailableVersion
+    End Sub
+
+    ''' <param name="releases">
+    ''' Used by InnoSetup
+    ''' </param>
+    Sub New(releases As Release)
+        ' Ordinal match is case-sensitive; with no matching ".exe" asset, exeFile is Nothing and
+        ' reading Size throws.
+        exeFile = releases.Assets.FirstOrDefault(Function(asset) asset.Name.EndsWith(".exe", StringComparison.Ordinal))
+
+        UpdateSizeBytes = exeFile.Size
+        ' The tag must parse as a Version, e.g. "1.2.3".
+        AvailableVersion = New Version(releases.TagName)
+
+        UpdateAvailable = AvailableVersion > DeploymentManager.RawVersion
+    End Sub
+
+    Public exeFile As ReleaseAsset
+
+
+    Public Property UpdateSizeBytes As Double
+    Public Property AvailableVersion As Version
+    Public Property UpdateAvailable As Boolean
+
+    Public ReadOnly Property SizeString As String
+        Get
+            ' Bytes to MiB, e.g. 1,572,864 / 1024 / 1024 = 1.5.
+            Dim mbyteSize As Double = UpdateSizeBytes / 1024 / 1024
+
+            ' Two decimals, formatted with the current culture.
+            Return Math.Round(mbyteSize, 2).ToString()
+        End Get
+    End Property
+
+    Public ReadOnly Property InstalledVersion() As String
+        Get
+            Dim inst As Version = DeploymentManager.RawVersion
+            Return inst.ToString()
+        End Get
+
+    End Property
+
+
+End Class
+End Namespace
