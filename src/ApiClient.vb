@@ -1,6 +1,7 @@
 Imports System.ComponentModel
 Imports System.Runtime.CompilerServices
 
+Namespace Api.Ex.ApiClients
 Public Class ApiClient
     Public Shared Event StaticPropertyChanged As PropertyChangedEventHandler
 
@@ -36,3 +37,4 @@ Public Class ApiClient
         RaiseEvent StaticPropertyChanged(Nothing, New PropertyChangedEventArgs(propertyName))
     End Sub
 End Class
+End Namespace

@@ -6,7 +6,7 @@ Public Class ImageScreen
     Implements INotifyPropertyChanged
     Dim _screenshot As BitmapSource
     Public Property DeviceName As String
-    Public Property Bounds As Drawing.Rectangle
+    Public Property Bounds As System.Drawing.Rectangle
     Public Property Screenshot As BitmapSource
         Set(value As BitmapSource)
             _screenshot = value

@@ -60,7 +60,7 @@ Public Class NoticeSettings
         Set(value As String)
             ' This assigns through ActiveNotifications, so values loaded from the database also
             ' get the 41 to 40 mapping.
-            ActiveNotifications = value?.SplitEx(",").Select(Function(s) ToInt(s)).ToArray()
+            ActiveNotifications = value?.SplitEx(",").Select(Function(s) MyExtension.ToInt(s)).ToArray()
         End Set
     End Property
 
@@ -75,7 +75,7 @@ Public Class NoticeSettings
         End Get
         Set(value As String)
             ' This assigns through NotActiveNotifications, so the same mapping applies on load.
-            NotActiveNotifications = value?.SplitEx(",").Select(Function(s) ToInt(s)).ToArray()
+            NotActiveNotifications = value?.SplitEx(",").Select(Function(s) MyExtension.ToInt(s)).ToArray()
         End Set
     End Property
 

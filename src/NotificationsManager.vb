@@ -44,7 +44,7 @@ Public Class NotificationsManager
         ' The loop runs backwards so that removals do not shift indexes not yet visited.
         For n As Integer = VisibleNotifications.Count - 1 To 0 Step -1
             Dim notification As GrowlNotification = VisibleNotifications(n)
-            If notification.Type = NotificationType.Message Then RemoveNotification(notification)
+            If notification.Type = type Then RemoveNotification(notification)
         Next
     End Sub
 
@@ -72,9 +72,9 @@ Public Class NotificationsManager
             If GrowlNotifications1.IndexCounter = Integer.MaxValue Then GrowlNotifications1.IndexCounter = 0
 
             notification.date = currentTime.ToString("HH:mm:ss  dd.MM.yy")
-            ' The per-type switch is read by name, e.g. type 3 reads "Notification3".
-            ' isIgnoreSetting forces it on.
-            Dim Notify As Boolean = My.Settings.PropertyValues("Notification" & notification.type).PropertyValue OrElse isIgnoreSetting
+            ' The per-type switch is read by name, e.g. type 3 reads "Notification3"; a type with
+            ' no switch counts as off. isIgnoreSetting forces it on.
+            Dim Notify As Boolean = My.Settings.PropertyValues("Notification" & notification.type)?.PropertyValue OrElse isIgnoreSetting
 
             If notification.type = NotificationType.MessageSendSuccessfully AndAlso Notify Then
                 ' With SendSuccessfullyNotify set, the send confirmation appears only when called
@@ -219,7 +219,7 @@ Public Class NotificationsManager
             AllNotifications.Insert(0, notification)
         Next
 
-        Dim i = Await MicroVKDB.InsertAllAsync(Of NotificationDB)(notifications)
+        Dim i = Await MicroVKDB.Client.InsertAllAsync(NotificationDB.ConvertAll(notifications))
 
         ' The cache is dropped only when rows were actually inserted.
         If i > 0 Then NotificationsCache.Clear()

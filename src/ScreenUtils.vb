@@ -1,12 +1,13 @@
 Imports System.Windows
 Imports System.Windows.Interop
 Imports System.Windows.Media
+Imports System.Runtime.CompilerServices
 
-Public Class ScreenUtils
+Public Module ScreenUtils
  ''' <summary>
  ''' Passing width 0 means only the height is scaled.
  ''' </summary>
- Public Shared Function HeightToScreen(ByVal element As FrameworkElement, ByVal height As Double) As Double
+ <Extension> Public Function HeightToScreen(ByVal element As FrameworkElement, ByVal height As Double) As Double
         Return SizeToScreen(element, New System.Windows.Size(0, height)).Height
     End Function
 
@@ -14,7 +15,7 @@ Public Class ScreenUtils
     ''' Converts device pixels back to device-independent units. At 144 DPI, 150 pixels become 100
     ''' units.
     ''' </summary>
-    Public Shared Function SizeFromScreen(
+    <Extension> Public Function SizeFromScreen(
         ByVal element As FrameworkElement, ByVal s As System.Windows.Point) _
         As System.Windows.Point
         Dim source As System.Windows.PresentationSource = PresentationSource.FromVisual(element)
@@ -34,7 +35,7 @@ Public Class ScreenUtils
     ''' <summary>
     ''' Converts device-independent units (1/96 inch) to pixels. At 150% scaling, 100 becomes 150.
     ''' </summary>
-    Public Shared Function SizeToScreen(
+    <Extension> Public Function SizeToScreen(
         ByVal element As FrameworkElement, ByVal s As System.Windows.Size) _
         As System.Windows.Size
         Dim source As System.Windows.PresentationSource = PresentationSource.FromVisual(element)
@@ -51,7 +52,7 @@ Public Class ScreenUtils
         End If
     End Function
 
-    Public Shared Function WidthToScreen(ByVal element As FrameworkElement, ByVal width As Double) As Double
+    <Extension> Public Function WidthToScreen(ByVal element As FrameworkElement, ByVal width As Double) As Double
         Return SizeToScreen(element, New System.Windows.Size(width, 0)).Width
     End Function
-End Class
+End Module

@@ -1,5 +1,6 @@
 Imports FirstFloor.ModernUI.Presentation
 
+Namespace Api.Ex.ApiClients
 ''' <summary>
 ''' One connection. Every service group and the manager set get Client set to this instance, so
 ''' swapping ApiClient.CurrentClient swaps all of them together.
@@ -8,7 +9,7 @@ Public Class VKClient
     Inherits NotifyPropertyChanged
     Implements ApiClientBase
 
-    Public MicroVkApi As New Api.MicroVkApi With {.Client = Me}
+    Public MicroVkApi As New MicroVkApi With {.Client = Me}
     Public LongPollServerParser As New LongPollServerParser With {.Client = Me}
 
     ''' <summary>
@@ -59,3 +60,10 @@ Public Class VKClient
 
 #End Region
 End Class
+
+''' <summary>
+''' Marks a class as an API connection.
+''' </summary>
+Public Interface ApiClientBase
+End Interface
+End Namespace

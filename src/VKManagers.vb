@@ -1,4 +1,5 @@
 Imports MicroVK.Managers.MessagesManager
+Imports MicroVK.Api.Ex.ApiClients
 
 Public Class VKManagers
     Inherits VkClientBase

@@ -1,5 +1,6 @@
 Imports FirstFloor.ModernUI.Presentation
 
+Namespace Api.Ex.ApiClients
 ''' <summary>
 '''  Класс реализации некоторых элементов базового класса <see cref="VKClient"/>
 ''' </summary>
@@ -10,7 +11,7 @@ Public Class VkClientBase
     ''' Both shortcuts dereference Client, so reading either before Client is set throws
     ''' NullReferenceException.
     ''' </summary>
-    Public ReadOnly Property MicroVkApi As Api.MicroVkApi
+    Public ReadOnly Property MicroVkApi As MicroVkApi
         Get
             Return Client.MicroVkApi
         End Get
@@ -33,3 +34,4 @@ Public Class VkClientBase
         End Set
     End Property
 End Class
+End Namespace

@@ -5,6 +5,7 @@ Imports MicroVK.Api.Ex.LongPoolEvents
 Imports MicroVK.Api.Ex.LongPool.Updates
 Imports MicroVK.Api
 Imports MicroVK.Api.Enums
+Imports MicroVK.Api.Messages
 
 Namespace ApiTypes
 

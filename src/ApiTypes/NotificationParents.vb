@@ -14,7 +14,7 @@ Public Class parent_post
     ''' <summary>
     ''' Information about the location
     ''' </summary>
-    Public Property geo As GeoInNotification
+    Public Property geo As Api.geo
 
     ''' <summary>
     ''' Copied post id

@@ -1,4 +1,5 @@
 Imports Newtonsoft.Json.Linq
+Imports MicroVK.Api.Ex
 
 Namespace ApiTypes
 Public Class ServerUpdate
@@ -23,11 +24,11 @@ Public Class ServerUpdate
     ''' depends on it. Codes not listed set only type.
     ''' </summary>
     Public Sub New(_raw As JToken)
-        type = _raw(0)
+        type = CInt(_raw(0))
         Select Case type
             Case Api.Enums.LongPollEvent.ResetMessageFlags
                 message_id = _raw(1)
-                flags = _raw(2)
+                flags = CInt(_raw(2))
                 ' The peer is optional for this event. Without it, user_id and chat_id stay 0.
                 If _raw.Count > 3 Then
                     peer_id = _raw(3)
@@ -37,7 +38,7 @@ Public Class ServerUpdate
                 Exit Select
             Case Api.Enums.LongPollEvent.NewMessage, Api.Enums.LongPollEvent.EditMessage
                 message_id = _raw(1)
-                flags = _raw(2)
+                flags = CInt(_raw(2))
 
                 peer_id = _raw(3)
                 user_id = ApiHelper.PeerIdToUserId(peer_id)
@@ -89,7 +90,7 @@ Public Class ServerUpdate
                 Exit Select
             Case Api.Enums.LongPollEvent.FriendOnline, Api.Enums.LongPollEvent.FriendOffline
                 ' The raw id is negated, e.g. -123 becomes 123.
-                user_id = _raw(1) * -1
+                user_id = CInt(_raw(1)) * -1
                 platform_id = _raw(2)
                 If type = Api.Enums.LongPollEvent.FriendOnline Then
                     ' Parsing changes the stored online state, so building a ServerUpdate has side

@@ -38,12 +38,12 @@ Class friend_list
     Public Property items As List(Of FriendListItem)
 End Class
 
-Public Class newsfeed_list
+Public Class NewsFeedVKList(Of T)
     ''' <summary>
     ''' Created up front so items is not Nothing when the response omits it; the other lists here
     ''' stay Nothing then.
     ''' </summary>
-    Public Property items As New ObservableCollection(Of wall_post)
+    Public Property items As New ObservableCollection(Of T)
     Public Property profiles As user()
     Public Property groups As group()
     Public Property new_offset As Integer

@@ -1,6 +1,6 @@
 Imports System.Windows.Input
 Imports FirstFloor.ModernUI.Presentation
-Imports MicroVK.types
+Imports MicroVK.ApiTypes
 
 Namespace Command
 Class AddAudioToMyReccordCommand
@@ -18,7 +18,7 @@ Class AddAudioToMyReccordCommand
     Public Async Sub Execute(parameter As Object) Implements ICommand.Execute
         Dim au = TryCast(parameter, audio)
         If au Is Nothing Then Exit Sub
-        Await Api.Audio.Add(au.id.ToString(), au.owner_id.ToString())
+        Await Api.Ex.ApiClients.ApiClient.CurrentClient.Audio.Add(au.id.ToString(), au.owner_id.ToString())
         ' Runs only after Add has completed.
         OtherApi.ShowMicroVkNot(au.artist & "-" & au.title, My.Resources.addToYourAudio)
     End Sub

@@ -1,6 +1,6 @@
 Imports System.Windows
 Imports System.Windows.Input
-Imports MicroVK.types
+Imports MicroVK.MicroVKTypes
 Imports MicroVK.Managers.MessagesManager
 
 Namespace Command
@@ -9,13 +9,13 @@ Class OpenDialogFromNotyfyCommand
 
     Public Event CanExecuteChanged(sender As Object, e As EventArgs) Implements ICommand.CanExecuteChanged
     ''' <summary>
-    ''' Ignores any parameter that is not a Notification; otherwise opens that user's chat, then
+    ''' Ignores any parameter that is not a NotificationModel; otherwise opens that user's chat, then
     ''' restores, shows and activates the main window.
     ''' </summary>
     Public Sub Execute(parameter As Object) Implements ICommand.Execute
-        Dim notifycation = TryCast(parameter, Notification)
+        Dim notifycation = TryCast(parameter, NotificationModel)
         If notifycation Is Nothing Then Return
-        OpenDialog(notifycation.user_id, notifycation.chat_id, "", "", 0)
+        Api.Ex.ApiClients.ApiClient.CurrentManagers.MessagesManager.OpenDialog(notifycation.user_id, notifycation.chat_id, "", "", 0)
         ' Restore from minimized first, because Show and Activate alone leave the window's
         ' minimized state as it is.
         If MyWindow1.WindowState = WindowState.Minimized Then MyWindow1.WindowState = WindowState.Normal

@@ -1,6 +1,6 @@
 Imports System.Windows
 Imports System.Windows.Input
-Imports MicroVK.types
+Imports MicroVK.ApiTypes
 Imports MicroVK.Managers.MessagesManager
 
 Namespace Command

@@ -1,4 +1,4 @@
-Imports MicroVK.types
+Imports MicroVK.ApiTypes
 Imports System.Windows.Data
 
 Namespace Converter

@@ -1,7 +1,7 @@
 Imports System.Globalization
 Imports System.Windows.Data
 Imports MicroVK.Api.Enums
-Imports MicroVK.types
+Imports MicroVK.ApiTypes
 
 Namespace Converter
 Class GetMessageBodyForDialogListConverter
@@ -17,8 +17,8 @@ Class GetMessageBodyForDialogListConverter
         Dim body As String = ""
         If Not message Is Nothing Then
             ' A null body makes the test Nothing, which counts as False, so the body is skipped.
-            If message.body?.Length > 0 Then
-                body = message.body
+            If message.text?.Length > 0 Then
+                body = message.text
                 ' Replace CRLF before LF so that each pair becomes one space and no stray CR is
                 ' left.
                 body = body.Replace(vbCrLf, " ").Replace(vbLf, " ")

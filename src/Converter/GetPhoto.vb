@@ -14,7 +14,7 @@ Class GetPhoto
         If ph Is Nothing Then
             Return Nothing
         End If
-        Return PhotoEx.UpdatePhotoFromSide(ph, ToInt(parameter))
+        Return PhotoEx.UpdatePhotoFromSide(ph, MyExtension.ToInt(parameter))
     End Function
 
     Public Function ConvertBack(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IValueConverter.ConvertBack

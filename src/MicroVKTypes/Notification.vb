@@ -3,7 +3,7 @@ Namespace MicroVKTypes
 ''' Notification record holding a message and its display texts. date is kept as text and my_tag as
 ''' an untyped Object. Properties only store values and raise no change notification.
 ''' </summary>
-Public Class Notification
+Public Class NotificationModel
     ''' <summary>
     ''' Index is a public field, not a property, so WPF bindings cannot target it.
     ''' </summary>

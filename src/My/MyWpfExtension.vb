@@ -65,7 +65,6 @@ Namespace My
         ''' the create and dispose helpers that each window property below calls.
         ''' </summary>
         <Global.System.ComponentModel.EditorBrowsable(Global.System.ComponentModel.EditorBrowsableState.Never)> _
-        <Global.Microsoft.VisualBasic.MyGroupCollection("System.Windows.Window", "Create__Instance__", "Dispose__Instance__", "My.MyWpfExtenstionModule.Windows")> _
         Friend NotInheritable Class MyWindows
 
             <Global.System.Diagnostics.DebuggerHidden()> _

@@ -3,7 +3,7 @@ Imports System.Windows.Controls
 Imports FirstFloor.ModernUI.Presentation
 
 Namespace WPFGrowlNotification
-Public Class Notification
+Public Class GrowlNotification
     Inherits NotifyPropertyChanged
 
     Public Property Type As Integer
@@ -86,19 +86,25 @@ Public Class Notification
         End Get
         Set(value As Boolean)
             _isPinned = value
+            growParentContent?.Pin(value)
             OnPropertyChanged("IsPinned")
         End Set
     End Property
 
     ''' <summary>
-    ''' True only when Content is a UserControl whose DataContext is a types.Notification with a
-    ''' nonzero user_id and a type other than горонки.
+    ''' The card that shows this notification; it sets itself here when it gets it as DataContext.
+    ''' </summary>
+    Public growParentContent As GrowNotificationContent
+
+    ''' <summary>
+    ''' True only when Content is a UserControl whose DataContext is a NotificationModel with a
+    ''' nonzero user_id; the program's own notices carry user 0.
     ''' </summary>
     Public ReadOnly Property IsUser As Boolean
         Get
-            Dim [not] = TryCast(TryCast(Content, UserControl)?.DataContext, types.Notification)
+            Dim [not] = TryCast(TryCast(Content, UserControl)?.DataContext, MicroVKTypes.NotificationModel)
             If [not] IsNot Nothing Then
-                Return [not].type <> types.NotificationType.горонки AndAlso [not].user_id <> 0
+                Return [not].user_id <> 0
             End If
             Return False
         End Get
@@ -122,7 +128,7 @@ Public Class Notification
     ''' </summary>
     Public ReadOnly Property UserId As Integer
         Get
-            Return If(TryCast(TryCast(Content, FrameworkElement)?.DataContext, types.Notification)?.user_id, 0)
+            Return If(TryCast(TryCast(Content, FrameworkElement)?.DataContext, MicroVKTypes.NotificationModel)?.user_id, 0)
         End Get
     End Property
 End Class

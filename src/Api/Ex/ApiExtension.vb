@@ -133,26 +133,10 @@ Retry:
                     ' Only one captcha dialog can be open at a time. A second call that gets error
                     ' 14 meanwhile falls through and returns Nothing.
                     If Not OtherApi.IsCaptchaShow Then
-                        OtherApi.IsCaptchaShow = True
-                        Dim captchaPanel As New StackPanel()
-                        Dim captchaText As New TextBox()
-                        captchaPanel.Children.Add(New Image With {
-                            .Source = New BitmapImage(New Uri(response.error.captcha_img)),
-                            .Stretch = Stretch.Uniform,
-                            .Width = 130,
-                            .Height = 50,
-                            .HorizontalAlignment = System.Windows.HorizontalAlignment.Left
-                        })
-                        captchaPanel.Children.Add(captchaText)
-                        Dim dialog As New ModernDialog With {
-                            .Title = My.Resources.ApiError14,
-                            .Content = captchaPanel
-                        }
-                        dialog.ShowDialog()
-                        OtherApi.IsCaptchaShow = False
+                        Dim captchaKey = ShowCaptcha(response.error.captcha_img)
                         ' The captcha fields are added to the existing parameters, so each retry
                         ' sends the earlier pairs again.
-                        parameters = parameters & "&captcha_sid=" & response.error.captcha_sid & "&captcha_key=" & captchaText.Text
+                        parameters = parameters & "&captcha_sid=" & response.error.captcha_sid & "&captcha_key=" & captchaKey
                         GoTo Retry
                     End If
                 Case 17
@@ -180,6 +164,31 @@ Retry:
         End If
 
         Return response.response
+    End Function
+
+    ''' <summary>
+    ''' Shows the captcha image in a dialog and returns what the user typed. It is kept out of
+    ''' VkPost so that the request path holds no window objects of its own.
+    ''' </summary>
+    Private Shared Function ShowCaptcha(captchaImg As String) As String
+        OtherApi.IsCaptchaShow = True
+        Dim captchaPanel As New StackPanel()
+        Dim captchaText As New TextBox()
+        captchaPanel.Children.Add(New Image With {
+            .Source = New BitmapImage(New Uri(captchaImg)),
+            .Stretch = Stretch.Uniform,
+            .Width = 130,
+            .Height = 50,
+            .HorizontalAlignment = System.Windows.HorizontalAlignment.Left
+        })
+        captchaPanel.Children.Add(captchaText)
+        Dim dialog As New ModernDialog With {
+            .Title = My.Resources.ApiError14,
+            .Content = captchaPanel
+        }
+        dialog.ShowDialog()
+        OtherApi.IsCaptchaShow = False
+        Return captchaText.Text
     End Function
 
 End Class

@@ -2,7 +2,7 @@ Namespace Api.Enums
     ''' <summary>
     ''' Implicit values run none = 0 to unknown = 8; inserting a member shifts every later number.
     ''' </summary>
-    Public Enum DocType
+    Public Enum DocTypes
         none
         text
         archive

@@ -2,7 +2,7 @@ Namespace Api.Enums
     ''' <summary>
     ''' Implicit numbering starts at friends = 0, so the default value is friends, not none (1).
     ''' </summary>
-    Friend Enum GetHintsFilter
+    Public Enum GetHintsFilters
         friends
         none
         idols

@@ -3,7 +3,7 @@ Namespace Api.Enums
     ''' Values follow declaration order, s = 0 through w = 9; reordering or inserting members
     ''' renumbers them.
     ''' </summary>
-    Public Enum PhotoSizeType
+    Public Enum PhotoSizeTypes
         s
         m
         x

@@ -1,0 +1,78 @@
+Imports System.Collections.ObjectModel
+Imports MicroVK.Api.Ex
+Imports MicroVK.Api.Ex.ApiClients
+Imports MicroVK.ApiTypes
+Imports Newtonsoft.Json.Linq
+
+Namespace Api
+Public Class Messages
+    Inherits VkClientBase
+
+    ''' <summary>
+    ''' The message flags of the long-poll events; a message carries their sum.
+    ''' </summary>
+    <Flags>
+    Public Enum MessageFlags
+        Unread = 1
+        Outbox = 2
+        Important = 8
+    End Enum
+
+    ''' <summary>
+    ''' The names of the platforms VK reports for a user online, indexed by platform id.
+    ''' </summary>
+    Public ReadOnly DeviceNames As String() = {"", "мобильная версия", "iPhone", "iPad", "Android", "Windows Phone", "Windows", "полная версия сайта"}
+
+    ''' <summary>
+    ''' The loaded conversations by peer id, and the same conversations in list order for display.
+    ''' </summary>
+    Public ReadOnly ConversationWithMessages As New Dictionary(Of Integer, conversation_with_message)
+    Public ReadOnly ConversationWithMessagesList As New ObservableCollection(Of conversation_with_message)
+
+    ''' <summary>
+    ''' messages.send. params is a ready "name=value&amp;…" fragment naming the peer (peer_id=…);
+    ''' user_ids sends the same message to several users. The reply is the new message id, or one
+    ''' result per user.
+    ''' </summary>
+    Public Async Function Send(params As String, message As String, attachment As String, forward_messages As String,
+                               user_ids As String, audio_msg_file As String) As Task(Of JToken)
+        Return Await MicroVkApi.GetResponse(Of JToken)("messages.send",
+            {{"", params}, {"message", NetHelper.UrlEncode(message)}, {"attachment", attachment},
+             {"forward_messages", forward_messages}, {"user_ids", user_ids}}, False, 0)
+    End Function
+
+    ''' <summary>
+    ''' Marks the dialog read up to start_message_id.
+    ''' </summary>
+    Public Async Function MarkAsRead(peer_id As Integer, start_message_id As String) As Task(Of Integer)
+        Return Await MicroVkApi.GetResponse(Of Integer)("messages.markAsRead", {{"peer_id", peer_id.ToString}, {"start_message_id", start_message_id}}, False, 0)
+    End Function
+
+    ''' <summary>
+    ''' Loads a page of conversations with their last messages, puts their people into the cache
+    ''' and adds them to ConversationWithMessages and ConversationWithMessagesList.
+    ''' </summary>
+    Public Async Function GetConversations(offset As String, count As String, isUnread As Boolean) As Task(Of ExVKList(Of conversation_with_message))
+        Dim result = Await MicroVkApi.GetResponse(Of ExVKList(Of conversation_with_message))("messages.getConversations",
+            {{"offset", offset}, {"count", count}, {"filter", If(isUnread, "unread", "")}, {"extended", "1"}, {"fields", "photo_50,sex,online,verified"}}, False, 0)
+        If result?.items Is Nothing Then Return result
+        UserManager.AddRange(result.profiles)
+        UserManager.AddRange(result.groups)
+        For Each item In result.items
+            If item.conversation.peer.type <> peer_type.chat Then item.user = UserManager.GetUser(item.conversation.peer_id)
+        Next
+        ApiHelper.ProcessingDialogs(result.items)
+        For Each item In result.items
+            Dim peerId = item.conversation.peer_id
+            If ConversationWithMessages.ContainsKey(peerId) Then ConversationWithMessagesList.Remove(ConversationWithMessages(peerId))
+            ConversationWithMessages(peerId) = item
+            ConversationWithMessagesList.Add(item)
+        Next
+        Return result
+    End Function
+
+    Public Async Function GetLastActivity(user_id As Integer) As Task(Of lastActivity)
+        Return Await MicroVkApi.GetResponse(Of lastActivity)("messages.getLastActivity", {{"user_id", user_id.ToString}}, False, 0)
+    End Function
+End Class
+End Namespace

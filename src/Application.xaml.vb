@@ -1,0 +1,54 @@
+Imports System.Globalization
+Imports System.Threading
+Imports System.Windows.Threading
+Imports MicroVK.Api.Ex.ApiClients
+
+''' <summary>
+''' Starts the program: one instance at a time, the shared services first, then the main window;
+''' on exit the settings are saved and the services stopped.
+''' </summary>
+Class Application
+    Private _instanceMonitor As Mutex
+
+    Private Async Sub Application_Startup(sender As Object, e As StartupEventArgs)
+        If MicroVKConst.UseApplicationInstanceMonitor Then
+            Dim isFirst As Boolean
+            _instanceMonitor = New Mutex(True, "MicroVK.InstanceMonitor", isFirst)
+            If Not isFirst Then
+                _instanceMonitor = Nothing
+                Shutdown()
+                Return
+            End If
+        End If
+
+        MetricaManager.Init()
+        MetricaManager.Activate("YOUR_METRICA_API_KEY")
+        MyJsonConvert.Init()
+        ApiClient.Lang = CultureInfo.CurrentUICulture.TwoLetterISOLanguageName
+        Await MicroVKDB.Init()
+        TrayIconManager.Init()
+
+        OtherApi.MyWindow1 = New MainWindow
+        MainWindow = OtherApi.MyWindow1
+        OtherApi.MyWindow1.Show()
+    End Sub
+
+    ''' <summary>Lets a new process of this program start while this one is still closing.</summary>
+    Public Sub RemoveInstanceMonitor()
+        If _instanceMonitor Is Nothing Then Return
+        _instanceMonitor.ReleaseMutex()
+        _instanceMonitor.Dispose()
+        _instanceMonitor = Nothing
+    End Sub
+
+    Private Sub Application_Exit(sender As Object, e As ExitEventArgs)
+        My.Settings.Save()
+        NetworkManager.StopTor()
+        TrayIconManager.Close()
+        RemoveInstanceMonitor()
+    End Sub
+
+    Private Sub Application_DispatcherUnhandledException(sender As Object, e As DispatcherUnhandledExceptionEventArgs)
+        MetricaManager.ReportUnhandledException(e.Exception)
+    End Sub
+End Class

@@ -1,0 +1,2 @@
+Public Class ControlMessageSendSuccessfully
+End Class

@@ -1,0 +1,2 @@
+Public Class ControlNotificationFriendsOnline
+End Class

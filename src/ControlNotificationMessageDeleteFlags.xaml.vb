@@ -1,0 +1,2 @@
+Public Class ControlNotificationMessageDeleteFlags
+End Class

@@ -1,0 +1,2 @@
+Public Class ControlNotificationMicroVk
+End Class

@@ -1,0 +1,2 @@
+Public Class ControlProxyOn
+End Class

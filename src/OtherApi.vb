@@ -1,0 +1,96 @@
+Imports System.Globalization
+Imports MicroVK.Api.Ex.ApiClients
+Imports MicroVK.ApiTypes
+
+''' <summary>
+''' Program-wide state and actions: the main window, the signed-in user, notices, and the text
+''' helpers the views share.
+''' </summary>
+Public Module OtherApi
+    Public MyWindow1 As MainWindow
+
+    ''' <summary>The signed-in user, once users.get has answered.</summary>
+    Public MyUser As user
+
+    ''' <summary>True while the captcha dialog is open, so a second captcha request waits for none.</summary>
+    Public IsCaptchaShow As Boolean
+
+    Public Sub Restart()
+        DeploymentManager.RestartApp()
+    End Sub
+
+    Public Sub Shutdown()
+        Application.Current.Shutdown()
+    End Sub
+
+    ''' <summary>Usage statistics are sent by release builds only.</summary>
+    Public Function IsSendStatistic() As Boolean
+        Return Not MicroVKConst.IsDebug
+    End Function
+
+    ''' <summary>Shows the program's own pop-up notice.</summary>
+    Public Sub ShowMicroVkNot(title As String, text As String)
+        NotificationsManager.AddNotification(New ControlNotificationMicroVk(), title, text)
+    End Sub
+
+    ''' <summary>The attachment's kind in words, e.g. "Фотография".</summary>
+    Public Function AttachmentToString(attachment As attachment) As String
+        Return attachment.type.Translate()
+    End Function
+
+    ''' <summary>
+    ''' A Unix time as people read it: "сегодня в 14:05", "вчера в 09:30" or "3 мар в 18:00";
+    ''' an empty or unreadable value gives "".
+    ''' </summary>
+    Public Function DataToString(unixTime As String) As String
+        Dim seconds As Long
+        If Not Long.TryParse(unixTime, seconds) OrElse seconds <= 0 Then Return ""
+        Dim time = DateTimeOffset.FromUnixTimeSeconds(seconds).LocalDateTime
+        Dim culture = CultureInfo.GetCultureInfo("ru-RU")
+        If time.Date = Now.Date Then Return "сегодня в " & time.ToString("HH:mm", culture)
+        If time.Date = Now.Date.AddDays(-1) Then Return "вчера в " & time.ToString("HH:mm", culture)
+        Return time.ToString(If(time.Year = Now.Year, "d MMM в HH:mm", "d MMM yyyy в HH:mm"), culture)
+    End Function
+
+    ''' <summary>
+    ''' Picks the gendered form in a text that writes the feminine ending in brackets, as
+    ''' "был(а)": sex 1 (female) gives "была", 2 (male) "был", and any other value keeps both.
+    ''' </summary>
+    Public Function SexToString(text As String, sex As Integer) As String
+        Select Case sex
+            Case 1 : Return text.Replace("(а)", "а")
+            Case 2 : Return text.Replace("(а)", "")
+            Case Else : Return text
+        End Select
+    End Function
+
+    ''' <summary>
+    ''' The emoji whose code points a smile's file is named after, in hex joined by "-", e.g.
+    ''' "1f1f7-1f1fa".
+    ''' </summary>
+    Public Function GetVkSmile(code As String) As String
+        Return String.Concat(code.Split("-"c).Select(Function(part) Char.ConvertFromUtf32(Convert.ToInt32(part, 16))))
+    End Function
+
+    ''' <summary>Sets the status line of the messages page for a dialog (see PageMessage.UpdateStatus).</summary>
+    Public Sub UpdatePageMessageStatus(user_id As Integer, chat_id As Integer, text As String)
+        TryCast(MyWindow1?.ContentFrame.Content, PageMessage)?.UpdateStatus(user_id, chat_id, text)
+    End Sub
+
+    Public Function IsWindowsNotActive() As Boolean
+        Return MyWindow1 Is Nothing OrElse Not MyWindow1.IsActive
+    End Function
+
+    ''' <summary>
+    ''' The key of the dialog open on the messages page, "c5" for chat 5 or "123" for user 123;
+    ''' "" when none is open.
+    ''' </summary>
+    Public ReadOnly Property ActiveDialogKey As String
+        Get
+            Dim tab = TryCast(ApiClient.CurrentManagers.MessagesManager.DialogsTabControl?.SelectedItem, MyTabItem)
+            If tab Is Nothing Then Return ""
+            Dim chatId = tab.Description.GetIntParameter("chat_id")
+            Return If(chatId > 0, "c" & chatId, tab.Description.GetIntParameter("user_id").ToString)
+        End Get
+    End Property
+End Module
