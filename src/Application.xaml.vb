@@ -28,9 +28,8 @@ Class Application
         Await MicroVKDB.Init()
         TrayIconManager.Init()
 
-        OtherApi.MyWindow1 = New MainWindow
-        MainWindow = OtherApi.MyWindow1
-        OtherApi.MyWindow1.Show()
+        MainWindow = New MainWindow
+        MainWindow.Show()
     End Sub
 
     ''' <summary>Lets a new process of this program start while this one is still closing.</summary>

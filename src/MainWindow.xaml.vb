@@ -10,6 +10,12 @@ Public Class MainWindow
     ''' <summary>What the flyout shows now; NavigationManager keeps these as its history.</summary>
     Public FlyoutsOptions1 As FlyoutsOptions
 
+    Public Sub New()
+        ' The first page (InitPage) loads while the window is built and already reaches it here.
+        OtherApi.MyWindow1 = Me
+        InitializeComponent()
+    End Sub
+
     Public Sub ShowFlyout(position As Position, uri As String, title As String, stretch As Boolean,
                           customWidth As Integer, isReload As Boolean)
         FlyoutsOptions1 = New FlyoutsOptions With {.Pos = position, .Uri = uri, .TitleFlyout = title,

@@ -35,15 +35,75 @@ Namespace My.Resources
             End Get
         End Property
 
+        Public ReadOnly Property ApiError10() As String
+            Get
+                Return ResourceManager.GetString("ApiError10", resourceCulture)
+            End Get
+        End Property
+
         Public ReadOnly Property ApiError14() As String
             Get
                 Return ResourceManager.GetString("ApiError14", resourceCulture)
             End Get
         End Property
 
+        Public ReadOnly Property ApiError15() As String
+            Get
+                Return ResourceManager.GetString("ApiError15", resourceCulture)
+            End Get
+        End Property
+
         Public ReadOnly Property ApiError17() As String
             Get
                 Return ResourceManager.GetString("ApiError17", resourceCulture)
+            End Get
+        End Property
+
+        Public ReadOnly Property ApiError18() As String
+            Get
+                Return ResourceManager.GetString("ApiError18", resourceCulture)
+            End Get
+        End Property
+
+        Public ReadOnly Property ApiError30() As String
+            Get
+                Return ResourceManager.GetString("ApiError30", resourceCulture)
+            End Get
+        End Property
+
+        Public ReadOnly Property ApiError6() As String
+            Get
+                Return ResourceManager.GetString("ApiError6", resourceCulture)
+            End Get
+        End Property
+
+        Public ReadOnly Property ApiError7() As String
+            Get
+                Return ResourceManager.GetString("ApiError7", resourceCulture)
+            End Get
+        End Property
+
+        Public ReadOnly Property ApiError9() As String
+            Get
+                Return ResourceManager.GetString("ApiError9", resourceCulture)
+            End Get
+        End Property
+
+        Public ReadOnly Property ApiError900() As String
+            Get
+                Return ResourceManager.GetString("ApiError900", resourceCulture)
+            End Get
+        End Property
+
+        Public ReadOnly Property ApiError901() As String
+            Get
+                Return ResourceManager.GetString("ApiError901", resourceCulture)
+            End Get
+        End Property
+
+        Public ReadOnly Property ApiError902() As String
+            Get
+                Return ResourceManager.GetString("ApiError902", resourceCulture)
             End Get
         End Property
 
@@ -62,6 +122,18 @@ Namespace My.Resources
         Public ReadOnly Property attachments() As String
             Get
                 Return ResourceManager.GetString("attachments", resourceCulture)
+            End Get
+        End Property
+
+        Public ReadOnly Property audio() As String
+            Get
+                Return ResourceManager.GetString("audio", resourceCulture)
+            End Get
+        End Property
+
+        Public ReadOnly Property [call]() As String
+            Get
+                Return ResourceManager.GetString("call", resourceCulture)
             End Get
         End Property
 
@@ -95,6 +167,12 @@ Namespace My.Resources
             End Get
         End Property
 
+        Public ReadOnly Property doc() As String
+            Get
+                Return ResourceManager.GetString("doc", resourceCulture)
+            End Get
+        End Property
+
         Public ReadOnly Property DownloadingApplicationFiles() As String
             Get
                 Return ResourceManager.GetString("DownloadingApplicationFiles", resourceCulture)
@@ -119,6 +197,12 @@ Namespace My.Resources
             End Get
         End Property
 
+        Public ReadOnly Property gift() As String
+            Get
+                Return ResourceManager.GetString("gift", resourceCulture)
+            End Get
+        End Property
+
         Public ReadOnly Property is_typing() As String
             Get
                 Return ResourceManager.GetString("is_typing", resourceCulture)
@@ -140,6 +224,18 @@ Namespace My.Resources
         Public ReadOnly Property latest_version() As String
             Get
                 Return ResourceManager.GetString("latest_version", resourceCulture)
+            End Get
+        End Property
+
+        Public ReadOnly Property link() As String
+            Get
+                Return ResourceManager.GetString("link", resourceCulture)
+            End Get
+        End Property
+
+        Public ReadOnly Property market() As String
+            Get
+                Return ResourceManager.GetString("market", resourceCulture)
             End Get
         End Property
 
@@ -203,6 +299,24 @@ Namespace My.Resources
             End Get
         End Property
 
+        Public ReadOnly Property photo() As String
+            Get
+                Return ResourceManager.GetString("photo", resourceCulture)
+            End Get
+        End Property
+
+        Public ReadOnly Property poll() As String
+            Get
+                Return ResourceManager.GetString("poll", resourceCulture)
+            End Get
+        End Property
+
+        Public ReadOnly Property post() As String
+            Get
+                Return ResourceManager.GetString("post", resourceCulture)
+            End Get
+        End Property
+
         Public ReadOnly Property properties() As String
             Get
                 Return ResourceManager.GetString("properties", resourceCulture)
@@ -221,6 +335,12 @@ Namespace My.Resources
             End Get
         End Property
 
+        Public ReadOnly Property sticker() As String
+            Get
+                Return ResourceManager.GetString("sticker", resourceCulture)
+            End Get
+        End Property
+
         Public ReadOnly Property unknown() As String
             Get
                 Return ResourceManager.GetString("unknown", resourceCulture)
@@ -230,6 +350,24 @@ Namespace My.Resources
         Public ReadOnly Property UpdateAvailable() As String
             Get
                 Return ResourceManager.GetString("UpdateAvailable", resourceCulture)
+            End Get
+        End Property
+
+        Public ReadOnly Property video() As String
+            Get
+                Return ResourceManager.GetString("video", resourceCulture)
+            End Get
+        End Property
+
+        Public ReadOnly Property wall() As String
+            Get
+                Return ResourceManager.GetString("wall", resourceCulture)
+            End Get
+        End Property
+
+        Public ReadOnly Property wall_reply() As String
+            Get
+                Return ResourceManager.GetString("wall_reply", resourceCulture)
             End Get
         End Property
 
