@@ -1,5 +1,6 @@
 Imports MicroVK.Api.Ex.ApiClients
 
+<Collection("VkApi")>
 Public Class UsersTests
     <Fact>
     Public Async Function GetSendsIdsFieldsAndTokenAndReadsTheUsers() As Task
