@@ -16,11 +16,12 @@ Public Class MyJsonConvert
     End Sub
 
     Private Shared Sub JsonConvert_Error(sender As Object, e As ErrorEventArgs)
-        Dim prop As PropertyInfo = e.CurrentObject.GetType().GetProperty(e.ErrorContext.Member.ToString())
-        Dim propType As Type = prop.PropertyType
+        ' A failing field, array item or unmatched name has no property here and is only reported.
+        Dim prop As PropertyInfo = If(e.ErrorContext.Member Is Nothing, Nothing, e.CurrentObject?.GetType().GetProperty(e.ErrorContext.Member.ToString()))
+        Dim propType As Type = prop?.PropertyType
         ' Enum members with a "none" value are reset to it when they fail to parse. Any other
         ' failing member keeps its prior value.
-        If propType.IsEnum AndAlso [Enum].IsDefined(propType, "none") Then
+        If propType IsNot Nothing AndAlso propType.IsEnum AndAlso [Enum].IsDefined(propType, "none") Then
             Dim toAssign = [Enum].Parse(propType, "none")
             prop.SetValue(e.CurrentObject, toAssign, Nothing)
         End If

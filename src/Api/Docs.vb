@@ -10,7 +10,7 @@ Partial Public Class Docs
     ''' Parameters go as name/value rows in a two-column array; here type is the only one.
     ''' </summary>
     Public Async Function GetUploadServer(type As String) As Task(Of UploadServer)
-        Return Await MicroVkApi.GetResponse(Of UploadServer)("docs.getWallUploadServer", New String(,) {{"type", type}}, False, 0)
+        Return Await MicroVkApi.GetResponse(Of UploadServer)("docs.getMessagesUploadServer", New String(,) {{"type", type}}, False, 0)
     End Function
 
     Public Async Function GetWallUploadServer() As Task(Of UploadServer)

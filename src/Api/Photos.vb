@@ -61,7 +61,7 @@ Namespace Api
                        "photos.getComments", New [String](,) {{"owner_id", owner_id}, {"photo_id", photo_id}, {"extended", "1"}}, False, 0)
             ' Runs before returning, so the comments already carry author profiles and groups; it
             ' needs the profiles and groups that the extended request returns.
-            Ex.ApiHelper.ProcessingComments(result.items,result.profiles,result.groups)
+            If result IsNot Nothing Then Ex.ApiHelper.ProcessingComments(result.items, result.profiles, result.groups)
             Return result?.items
         End Function
 

@@ -87,7 +87,7 @@ Namespace Api
                 {"need_likes", "1"},
                 {"count", count.ToEmptyStringIfZero()}
                                                                                     }, False, 0).ConfigureAwait(False)
-            ApiHelper.ProcessingComments(res?.items, res.profiles, res.groups)
+            If res IsNot Nothing Then ApiHelper.ProcessingComments(res.items, res.profiles, res.groups)
             Return res?.items
         End Function
 

@@ -15,7 +15,7 @@ Namespace ApiTypes
             AttachmentsTypes.photo,
             AttachmentsTypes.sticker,
             AttachmentsTypes.video,
-            AttachmentsTypes.post
+            AttachmentsTypes.wall
         }
 
         Private ReadOnly TopDocTypes As DocTypes() = {

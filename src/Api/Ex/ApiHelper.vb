@@ -138,7 +138,7 @@ Namespace Api.Ex
                 If item.copy_history?.Length > 0 Then
 
                     For Each CopyItem In item.copy_history
-                        item.copy_history(0).IsCopyHistory = True
+                        CopyItem.IsCopyHistory = True
 
                         If CopyItem.source_id >= 0 Then
                             CopyItem.source_name = usersDict.GetSafeValue(CopyItem.source_id)?.full_name

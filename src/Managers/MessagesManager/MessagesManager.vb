@@ -109,7 +109,7 @@ Public Class MicroVKDialog
     End Sub
 
     Public Async Function UpdateLastActivityAsync() As Task
-        If (Now - _lastActivityCheckTime).Minutes < 5 Then Return
+        If (Now - _lastActivityCheckTime).TotalMinutes < 5 Then Return
 
         ' Stamped before the await, so a call made while the request is running returns early and
         ' does not send a second request.
