@@ -544,5 +544,16 @@ Namespace My
                 Me("dsFontColorOutDark") = Value
             End Set
         End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(),
+         Global.System.Configuration.DefaultSettingValueAttribute("0")>
+        Public Property BestScore2048() As Integer
+            Get
+                Return CType(Me("BestScore2048"), Integer)
+            End Get
+            Set
+                Me("BestScore2048") = Value
+            End Set
+        End Property
     End Class
 End Namespace
