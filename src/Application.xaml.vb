@@ -30,6 +30,7 @@ Class Application
 
         MainWindow = New MainWindow
         MainWindow.Show()
+        Updater.UpdateManager.CheckUpdate()
     End Sub
 
     ''' <summary>Lets a new process of this program start while this one is still closing.</summary>

@@ -54,6 +54,10 @@ Public Class MainWindow
         TrayIconManager.SetUnreadTaskBarEvent(0)
     End Sub
 
+    Private Sub UpdateButton_OnClick(sender As Object, e As RoutedEventArgs)
+        ShowFlyout(Position.Left, "Content/Flyouts/UpdateAvailable.xaml", My.Resources.UpdateAvailable, False, 0, True)
+    End Sub
+
     Private Sub Flyout1_OnIsOpenChanged(sender As Object, e As RoutedEventArgs)
         NavigationManager.FlyoutOnIsOpenChanged()
     End Sub

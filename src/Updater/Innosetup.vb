@@ -4,9 +4,12 @@ Namespace Updater
 Public Class InnoSetup
     Inherits Updater
 
+    ''' <summary>The GitHub API the releases are read from.</summary>
+    Public Shared BaseAddress As Uri = GitHubClient.GitHubApiUrl
+
 #Disable Warning CC0022 ' Should be disposed
     Public Async Overrides Function Check(showUI As Boolean) As Task
-        Dim github = New GitHubClient(New ProductHeaderValue("MicroVK"))
+        Dim github = New GitHubClient(New ProductHeaderValue("MicroVK"), BaseAddress)
         Dim releases = Await github.Repository.Release.GetAll("Telvorio", "MicroVK")
 
 

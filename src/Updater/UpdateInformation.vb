@@ -14,15 +14,14 @@ Public Class UpdateInformation
             Return
         End If
 
-        ' Both flags must be set; an update that is not required leaves UpdateAvailable False.
-        UpdateAvailable = updateCheckInfo.UpdateAvailable And updateCheckInfo.IsUpdateRequired
+        UpdateAvailable = updateCheckInfo.UpdateAvailable
 
         If Not UpdateAvailable Then
             Return
         End If
 
         UpdateSizeBytes = updateCheckInfo.UpdateSizeBytes
-        AvailableVersion = updateCheckInfo.AvailableVersion
+        RemoteAppVersion = updateCheckInfo.AvailableVersion
     End Sub
 
     ''' <param name="releases">
@@ -35,17 +34,22 @@ Public Class UpdateInformation
 
         UpdateSizeBytes = exeFile.Size
         ' The tag must parse as a Version, e.g. "1.2.3".
-        AvailableVersion = New Version(releases.TagName)
+        RemoteAppVersion = New Version(releases.TagName)
 
-        UpdateAvailable = AvailableVersion > DeploymentManager.RawVersion
+        UpdateAvailable = RemoteAppVersion > DeploymentManager.RawVersion
+        UpdateInfoText = releases.Body
     End Sub
 
     Public exeFile As ReleaseAsset
 
 
     Public Property UpdateSizeBytes As Double
-    Public Property AvailableVersion As Version
+    Public Property RemoteAppVersion As Version
     Public Property UpdateAvailable As Boolean
+    ''' <summary>The release notes (InnoSetup); Nothing for ClickOnce.</summary>
+    Public Property UpdateInfoText As String
+    ''' <summary>The files of the update; neither updater reports them, so the list stays empty.</summary>
+    Public Property UpdateFiles As New List(Of ViewModels.UpdateFileViewModel)
 
     Public ReadOnly Property SizeString As String
         Get
@@ -57,7 +61,7 @@ Public Class UpdateInformation
         End Get
     End Property
 
-    Public ReadOnly Property InstalledVersion() As String
+    Public ReadOnly Property LocalAppVersion() As String
         Get
             Dim inst As Version = DeploymentManager.RawVersion
             Return inst.ToString()

@@ -5,9 +5,15 @@ Imports MahApps.Metro.Controls
 Namespace Updater
 Public Class UpdateManager
     ''' <summary>
-    ''' ClickOnce is the updater every check uses.
+    ''' The updater of the way the program was installed (MicroVKConst.DeploymentType).
     ''' </summary>
-    Public Shared currentUpdater As ClickOnce = New ClickOnce()
+    Public Shared currentUpdater As Updater = If(MicroVKConst.DeploymentType = DeploymentManager.DeploymentTypes.InnoSetup, New InnoSetup(), CType(New ClickOnce(), Updater))
+
+    Public Shared ReadOnly AppTitle As String = "MicroVK"
+    Public Shared ReadOnly AppVersion As String = DeploymentManager.Version3
+    Public Shared ReadOnly TextUpdateAvailable As String = "доступно обновление"
+    Public Shared ReadOnly TextNewVersion As String = "Новая версия"
+    Public Shared ReadOnly TextInstalled As String = "установлена"
 
     Public Shared ReadOnly Property UpdateInfo As UpdateInformation
         Get
@@ -23,10 +29,6 @@ Public Class UpdateManager
         Try
             Await currentUpdater.Check(showResult)
         Catch ee As Exception
-
-            If showResult Then
-                NotificationsManager.AddNotification(New ControlNotificationMicroVk(), "MicroVK", My.Resources.latest_version)
-            End If
 
             MetricaManager.ReportError(ee.Message, ee)
 

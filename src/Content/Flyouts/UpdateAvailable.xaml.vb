@@ -27,12 +27,12 @@ Public NotInheritable Class UpdateAvailable
     ''' </summary>
     Public Sub OnNavigatedTo(e As NavigationEventArgs) Implements IContent.OnNavigatedTo
         InstallButton.IsEnabled = False
-        If UpdateManager.UpdateInfo Is Nothing AndAlso Not DeploymentManager.IsNetworkDeployed Then
+        If Updater.UpdateManager.UpdateInfo Is Nothing AndAlso Not DeploymentManager.IsNetworkDeployed Then
             Return
         End If
 
         InstallButton.IsEnabled = True
-        DataContext = UpdateManager.UpdateInfo
+        DataContext = Updater.UpdateManager.UpdateInfo
         ' The BBCode block sits in the same grid cell as the install controls, so it is hidden to
         ' keep them visible.
         GitHubBBCodeBlock.Visibility = False.ToVisibility
@@ -44,6 +44,17 @@ Public NotInheritable Class UpdateAvailable
 
     Private Sub InstallButton_OnClick(sender As Object, e As RoutedEventArgs)
         InstallButton.IsEnabled = False
+
+        ' An InnoSetup release: its installer is downloaded and run.
+        Dim exeFile = Updater.UpdateManager.UpdateInfo?.exeFile
+        If exeFile IsNot Nothing Then
+            exePath = IO.Path.Combine(IO.Path.GetTempPath(), exeFile.Name)
+            Dim w As New WebClient
+            AddHandler w.DownloadProgressChanged, AddressOf w_DownloadProgressChanged
+            AddHandler w.DownloadFileCompleted, AddressOf w_DownloadFileCompleted
+            w.DownloadFileAsync(New Uri(exeFile.BrowserDownloadUrl), exePath)
+            Return
+        End If
 
         ' Removing before adding keeps repeated visits from attaching a handler twice; removing a
         ' handler that is not attached does nothing.
