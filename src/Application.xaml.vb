@@ -27,9 +27,12 @@ Class Application
         ApiClient.Lang = CultureInfo.CurrentUICulture.TwoLetterISOLanguageName
         Await MicroVKDB.Init()
         TrayIconManager.Init()
+        ThemeManager.Init()
+        ClipGeometriesHelper.Update()
 
         MainWindow = New MainWindow
-        MainWindow.Show()
+        ' Shows the main window, or only the compact dialog a microvk://im?…&compact=1 link asks for.
+        ProtocolHandler.ProcessingCommandLineArg(ProtocolHandler.GetQueryString())
     End Sub
 
     ''' <summary>Lets a new process of this program start while this one is still closing.</summary>

@@ -10,11 +10,12 @@ Imports MicroVK.Dialogs
 Public Class ClipGeometriesHelper
     Public Shared Sub Update()
         If Not My.Settings.RoundAvatars Then
-            Application.Current.Resources.MergedDictionaries.Remove(
-                Application.Current.Resources.MergedDictionaries.FirstOrDefault(Function(dictionary) dictionary.Contains("EllipseGeometry50")))
-            ' Insert throws unless at least six merged dictionaries exist. A later dictionary
-            ' overrides keys from earlier ones, so this position decides precedence.
-            Application.Current.Resources.MergedDictionaries.Insert(6,
+            Dim round = Application.Current.Resources.MergedDictionaries.FirstOrDefault(Function(dictionary) dictionary.Contains("EllipseGeometry50"))
+            Dim index = Application.Current.Resources.MergedDictionaries.IndexOf(round)
+            Application.Current.Resources.MergedDictionaries.Remove(round)
+            ' The square shapes take the round ones' place. A later dictionary overrides keys from
+            ' earlier ones, so this position decides precedence.
+            Application.Current.Resources.MergedDictionaries.Insert(index,
                                               New Windows.ResourceDictionary() With {
                                               .Source = New Uri("Styles/VK/ClipGeometry/ClipGeometries.xaml", UriKind.RelativeOrAbsolute)
                                               })

@@ -162,9 +162,8 @@ Public Class ProtocolHandler
         Dim nameDialog As ToDesktopDialog = New ToDesktopDialog(name)
         nameDialog.ShowDialog()
 
-        ' Cancelling stops here only when a name was passed in. With an empty name, the name from
-        ' the dialog is used either way.
-        If nameDialog.Result = False AndAlso Not name.IsNullOrEmpty() Then
+        ' Cancelling stops here, whatever name was passed in.
+        If nameDialog.Result = False Then
             nameDialog.Close()
             Return
         End If

@@ -77,6 +77,18 @@ Public Module OtherApi
         TryCast(MyWindow1?.ContentFrame.Content, PageMessage)?.UpdateStatus(user_id, chat_id, text)
     End Sub
 
+    ''' <summary>
+    ''' Puts the message colours of the dialog style settings into the application resources under
+    ''' the settings' names (dsColor, dsFontColor, dsColorOut, dsFontColorOut): the light ones for
+    ''' themes 0 and 2, the ones named …Dark for the dark themes 1 and 3.
+    ''' </summary>
+    Public Sub UpdateTheme()
+        Dim suffix = If(My.Settings.Theme Mod 2 = 1, "Dark", "")
+        For Each name In {"dsColor", "dsFontColor", "dsColorOut", "dsFontColorOut"}
+            Application.Current.Resources(name) = New SolidColorBrush(CType(ColorConverter.ConvertFromString(My.Settings(name & suffix).ToString()), Color))
+        Next
+    End Sub
+
     Public Function IsWindowsNotActive() As Boolean
         Return MyWindow1 Is Nothing OrElse Not MyWindow1.IsActive
     End Function

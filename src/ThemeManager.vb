@@ -4,8 +4,9 @@ Imports WPFSpark
 
 Public Class ThemeManager
     Public Shared Sub SetTheme(ByVal index As Integer)
-        ' Indexes 0-3 map to theme files. Any other value keeps the current ThemeSource, but the
-        ' settings are still saved and the windows still updated.
+        ' Indexes 0-3 map to theme files and are stored as the Theme setting. Any other value keeps
+        ' the current ThemeSource and setting, but the settings are still saved and the windows
+        ' still updated.
         Select Case index
             Case 0
                 AppearanceManager.Current.ThemeSource = New Uri("Themes/ThemeMyImage.xaml", UriKind.RelativeOrAbsolute)
@@ -16,6 +17,7 @@ Public Class ThemeManager
             Case 3
                 AppearanceManager.Current.ThemeSource = New Uri("Themes/ThemeAcrylicDark.xaml", UriKind.RelativeOrAbsolute)
         End Select
+        If index >= 0 AndAlso index <= 3 Then My.Settings.Theme = index
 
         UpdateTheme()
         My.Settings.Save()
