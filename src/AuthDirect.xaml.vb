@@ -30,7 +30,9 @@ Public NotInheritable Class AuthDirect
         Dim success As Integer = url.GetIntParameter("success")
         Dim [error] As Integer = url.GetIntParameter("fail")
         If success = 1 Then
+            LoginButton_OnClick(LoginButton, Nothing)
         ElseIf [error] = 1 Then
+            ShowError("Подтверждение входа не пройдено.")
         End If
     End Sub
 
@@ -66,8 +68,15 @@ Public NotInheritable Class AuthDirect
         ' depends on that.
         Dim response As HttpWebResponse = Nothing
         Dim responseText As String
+        PlayerModernProgressRing.IsActive = True
         Try
             responseText = Await _webClient.DownloadStringTaskAsync(url)
+            ' The reply is {"access_token":…,"expires_in":…,"user_id":…}.
+            Dim reply As JObject = JObject.Parse(responseText)
+            My.Settings.AccessToken = reply("access_token").ToString()
+            My.Settings.redirect_uri = ""
+            Await OtherApi.LoadMyUser(reply("user_id").ToString())
+            OtherApi.MyWindow1.ContentSource = New Uri("Pages/PageMessage.xaml", UriKind.RelativeOrAbsolute)
         Catch exception As WebException
             Dim responseException As WebException = exception
 
@@ -77,6 +86,7 @@ Public NotInheritable Class AuthDirect
             NetworkManager.AddError(responseException)
             ShowError(responseException.Message)
         End Try
+        PlayerModernProgressRing.IsActive = False
         If response IsNot Nothing AndAlso response.StatusCode = HttpStatusCode.Unauthorized Then
             Dim innerText As String = Await New StreamReader(response.GetResponseStream()).ReadToEndAsync()
             Dim vars As JObject = JObject.Parse(innerText)

@@ -21,6 +21,7 @@ Public NotInheritable Class InitPage
             My.Settings.AccessToken = ""
             OtherApi.MyWindow1.ContentSource = New Uri("Pages/StartPage.xaml", UriKind.RelativeOrAbsolute)
         Else
+            Await OtherApi.LoadMyUser()
             OtherApi.MyWindow1.ContentSource = New Uri("Pages/PageMessage.xaml", UriKind.RelativeOrAbsolute)
         End If
     End Sub

@@ -12,6 +12,14 @@ Public Module OtherApi
     ''' <summary>The signed-in user, once users.get has answered.</summary>
     Public MyUser As user
 
+    ''' <summary>
+    ''' Loads the signed-in user with photo_50 into MyUser (users.get); an empty id asks for the
+    ''' token's own user.
+    ''' </summary>
+    Public Async Function LoadMyUser(Optional userId As String = "") As Task
+        MyUser = (Await ApiClient.CurrentClient.Users.Get(userId, "photo_50"))?.FirstOrDefault()
+    End Function
+
     ''' <summary>True while the captcha dialog is open, so a second captcha request waits for none.</summary>
     Public IsCaptchaShow As Boolean
 
