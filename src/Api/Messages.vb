@@ -71,6 +71,33 @@ Public Class Messages
         Return result
     End Function
 
+    ''' <summary>
+    ''' A page of a dialog's history, newest first, with its people put into the cache and the
+    ''' read state of each message worked out.
+    ''' </summary>
+    Public Async Function GetHistory(peer_id As Integer, Optional offset As Integer = 0, Optional count As Integer = 50,
+                                     Optional start_message_id As String = "") As Task(Of vk_list)
+        Dim result = Await MicroVkApi.GetResponse(Of vk_list)("messages.getHistory",
+            {{"peer_id", peer_id.ToString}, {"offset", offset.ToEmptyStringIfZero()}, {"count", count.ToEmptyStringIfZero()},
+             {"start_message_id", start_message_id}, {"extended", "1"}, {"fields", "photo_50,sex,online"}}, False, 0)
+        Await ApiHelper.ProcessingMessages(result, Client)
+        Return result
+    End Function
+
+    ''' <summary>Deletes the messages (ids joined by commas); for_all also deletes them for the other side.</summary>
+    Public Async Function Delete(message_ids As String, Optional delete_for_all As Boolean = False) As Task(Of JToken)
+        Return Await MicroVkApi.GetResponse(Of JToken)("messages.delete", {{"message_ids", message_ids}, {"delete_for_all", delete_for_all.ToVKInt()}}, False, 0)
+    End Function
+
+    ''' <summary>Marks the messages (ids joined by commas) important, or not; the reply lists the ids changed.</summary>
+    Public Async Function MarkAsImportant(message_ids As String, important As Boolean) As Task(Of Integer())
+        Return Await MicroVkApi.GetResponse(Of Integer())("messages.markAsImportant", {{"message_ids", message_ids}, {"important", If(important, "1", "0")}}, False, 0)
+    End Function
+
+    Public Async Function GetLongPollServer() As Task(Of LongPollServer)
+        Return Await MicroVkApi.GetResponse(Of LongPollServer)("messages.getLongPollServer", {{"lp_version", MicroVKConst.LpVersion.ToString}}, False, 0)
+    End Function
+
     Public Async Function GetLastActivity(user_id As Integer) As Task(Of lastActivity)
         Return Await MicroVkApi.GetResponse(Of lastActivity)("messages.getLastActivity", {{"user_id", user_id.ToString}}, False, 0)
     End Function

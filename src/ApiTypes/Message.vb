@@ -200,7 +200,7 @@ Namespace ApiTypes
                 Me.id = .message_id
                 Me.text = .text
                 ' chat_id is not set here, so Key uses peer_id unless it was already cached.
-                Me.peer_id = .user_id
+                Me.peer_id = .peer_id
 
                 ' Keeps the raw timestamp as text, not a formatted date.
                 Me.date = .timestamp.ToString

@@ -101,9 +101,10 @@ Public Class ServerUpdate
                 End If
                 Exit Select
             Case Api.Enums.LongPollEvent.UserTypesTextInDialog, Api.Enums.LongPollEvent.UserTypesTextInChat
-                ' Typing events read user and chat ids directly, without peer conversion.
+                ' Typing events read user and chat ids directly, without peer conversion; only
+                ' typing in a chat carries a chat id (in a dialog the next element is flags).
                 user_id = _raw(1)
-                chat_id = _raw(2)
+                If type = Api.Enums.LongPollEvent.UserTypesTextInChat Then chat_id = _raw(2)
             Case Api.Enums.LongPollEvent.UnreadCountChanged
                 count = _raw(1)
                 Return
