@@ -51,8 +51,10 @@ Public Class VkServer
             End Try
             Dim method = context.Request.Url.AbsolutePath.Replace("/method/", "")
             Using reader As New IO.StreamReader(context.Request.InputStream, Encoding.UTF8)
+                ' A GET (the long-poll server) keeps its query instead of a form body.
+                Dim body = If(context.Request.HttpMethod = "GET", context.Request.Url.Query.TrimStart("?"c), reader.ReadToEnd())
                 SyncLock Requests
-                    Requests.Add(New KeyValuePair(Of String, String)(method, reader.ReadToEnd()))
+                    Requests.Add(New KeyValuePair(Of String, String)(method, body))
                 End SyncLock
             End Using
             Dim json As String = Nothing

@@ -47,7 +47,10 @@ Namespace Api.Ex
                     server = Nothing
                 Else
                     server.ts = updates.ts
-                    If updates.failed = 0 Then Apply(updates)
+                    If updates.failed = 0 Then
+                        Dim notifications = Apply(updates)
+                        If notifications.Any() Then NotificationsManager.ShowNotify(notifications)
+                    End If
                 End If
             End While
         End Function
@@ -77,17 +80,17 @@ Namespace Api.Ex
         End Function
 
         ''' <summary>
-        ''' Applies a batch of updates and hands the ones that make a pop-up to NotificationsManager.
+        ''' Applies a batch of updates; gives the pop-ups they make, in order.
         ''' </summary>
-        Friend Sub Apply(updates As LongPoolServerUpdates)
+        Friend Function Apply(updates As LongPoolServerUpdates) As List(Of NotificationModel)
             updates.UpdateInfo(Client)
             Dim notifications As New List(Of NotificationModel)
             For Each e In updates.infos
                 Dim notification = ApplyEvent(e)
                 If notification IsNot Nothing Then notifications.Add(notification)
             Next
-            If notifications.Any() Then NotificationsManager.ShowNotify(notifications)
-        End Sub
+            Return notifications
+        End Function
 
         Private Function ApplyEvent(e As LongPoolEvent) As NotificationModel
             Dim messages = Managers.MessagesManager

@@ -74,6 +74,8 @@ End Namespace
 Namespace System.Windows.Media
     Public Class Brush
     End Class
+    Public Class BrushConverter
+    End Class
     Public Class Brushes
     End Class
     Public Structure Color

@@ -11,6 +11,9 @@ End Namespace
 Namespace System.Windows
     Public Class Application
     End Class
+    Public Structure CornerRadius
+        Private _value As Integer
+    End Structure
     Public Class DataTemplate
     End Class
     Public Class ExceptionRoutedEventArgs
@@ -65,6 +68,8 @@ Namespace System.Windows.Controls
     End Class
     Public Class Button
     End Class
+    Public Class Canvas
+    End Class
     Public Class CheckBox
     End Class
     Public Class ComboBox
@@ -82,6 +87,8 @@ Namespace System.Windows.Controls
     Public Class DataGrid
     End Class
     Public Class DataTemplateSelector
+    End Class
+    Public Class Decorator
     End Class
     Public Enum Dock
         None
@@ -175,6 +182,8 @@ Namespace System.Windows.Controls.Primitives
     End Interface
     Public Class Popup
     End Class
+    Public Class RangeBase
+    End Class
     Public Class Selector
     End Class
     Public Class TextBoxBase
@@ -193,8 +202,12 @@ Namespace System.Windows.Data
     Public Class CollectionView
     End Class
     Public Interface IMultiValueConverter
+        Function Convert(values As Object(), targetType As Type, parameter As Object, culture As Globalization.CultureInfo) As Object
+        Function ConvertBack(value As Object, targetTypes As Type(), parameter As Object, culture As Globalization.CultureInfo) As Object()
     End Interface
     Public Interface IValueConverter
+        Function Convert(value As Object, targetType As Type, parameter As Object, culture As Globalization.CultureInfo) As Object
+        Function ConvertBack(value As Object, targetType As Type, parameter As Object, culture As Globalization.CultureInfo) As Object
     End Interface
     Public Class RelativeSource
     End Class
