@@ -55,6 +55,8 @@ Namespace System.Windows
     End Enum
     Public Class Window
     End Class
+    Public Class WindowCollection
+    End Class
     Public Enum WindowStartupLocation
         None
     End Enum
@@ -123,6 +125,8 @@ Namespace System.Windows.Controls
         None
     End Enum
     Public Class Panel
+    End Class
+    Public Class PasswordBox
     End Class
     Public Class ProgressBar
     End Class
@@ -236,6 +240,11 @@ Namespace System.Windows.Documents
     End Class
 End Namespace
 
+Namespace System.Windows.Interop
+    Public Class WindowInteropHelper
+    End Class
+End Namespace
+
 Namespace System.Windows.Markup
     Public Interface IStyleConnector
     End Interface
@@ -247,6 +256,9 @@ Namespace System.Windows.Media.Animation
 End Namespace
 
 Namespace System.Windows.Navigation
+    Public Delegate Sub NavigatedEventHandler()
+    Public Class NavigationEventArgs
+    End Class
     Public Class RequestNavigateEventArgs
     End Class
     Public Delegate Sub RequestNavigateEventHandler()
