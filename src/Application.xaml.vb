@@ -29,6 +29,8 @@ Class Application
         TrayIconManager.Init()
 
         MainWindow = New MainWindow
+        ' The window opens at the size and state it had when the program last closed.
+        Await SettingsDBManager.InitAll()
         MainWindow.Show()
     End Sub
 
@@ -42,6 +44,7 @@ Class Application
 
     Private Sub Application_Exit(sender As Object, e As ExitEventArgs)
         My.Settings.Save()
+        SettingsDBManager.SaveAll().Wait()
         NetworkManager.StopTor()
         TrayIconManager.Close()
         RemoveInstanceMonitor()

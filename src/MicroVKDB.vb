@@ -17,8 +17,8 @@ Public Class MicroVKDB
     End Sub
 
     ''' <summary>
-    ''' Opens or creates LocalApplicationData\MicroVK\Settings\MicroVk.db and makes sure both tables
-    ''' exist before anything reads them.
+    ''' Opens or creates LocalApplicationData\MicroVK\Settings\MicroVk.db and makes sure every table
+    ''' exists before anything reads it.
     ''' </summary>
     Public Shared Async Function Init() As Task
         Dim programFiles = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)
@@ -34,6 +34,7 @@ Public Class MicroVKDB
         ' needs no manual migration.
         Await Client.CreateTableAsync(Of NoticeSettings)
         Await Client.CreateTableAsync(Of MicroVKDBTypes.NotificationDB)
+        Await Client.CreateTableAsync(Of SettingsDB)
     End Function
     Public Shared Property Client As MicroVKDB
 

@@ -13,14 +13,8 @@ Public Class NoticeSettings
             Return _notActiveNotifications1
         End Get
         Set(value As Integer())
-            ' Every 41 is stored as 40, so reading the array back never yields 41. A Nothing array
-            ' stays Nothing.
-            _notActiveNotifications1 = value?.Select(Function(i)
-                                                         If i = 41 Then
-                                                             i = 40
-                                                         End If
-                                                         Return i
-                                                     End Function).ToArray()
+            ' The types are kept as given (41 stays 41), as NotificationsManager looks them up.
+            _notActiveNotifications1 = value
         End Set
     End Property
 
@@ -29,13 +23,7 @@ Public Class NoticeSettings
             Return _activeNotifications1
         End Get
         Set(value As Integer())
-            ' The 41 to 40 mapping matches NotActiveNotifications.
-            _activeNotifications1 = value?.Select(Function(i)
-                                                      If i = 41 Then
-                                                          i = 40
-                                                      End If
-                                                      Return i
-                                                  End Function).ToArray()
+            _activeNotifications1 = value
         End Set
     End Property
 
@@ -58,8 +46,7 @@ Public Class NoticeSettings
                                                                               End Function)?.Aggregate(Function(i, i1) i & If(i.IsNullOrEmpty(), "", ",") & i1), "")
         End Get
         Set(value As String)
-            ' This assigns through ActiveNotifications, so values loaded from the database also
-            ' get the 41 to 40 mapping.
+            ' This assigns through ActiveNotifications, so values loaded from the database fill it.
             ActiveNotifications = value?.SplitEx(",").Select(Function(s) MyExtension.ToInt(s)).ToArray()
         End Set
     End Property
@@ -74,7 +61,7 @@ Public Class NoticeSettings
                                                                                     End Function)?.Aggregate(Function(i, i1) i & If(i.IsNullOrEmpty(), "", ",") & i1), "")
         End Get
         Set(value As String)
-            ' This assigns through NotActiveNotifications, so the same mapping applies on load.
+            ' This assigns through NotActiveNotifications, so values loaded from the database fill it.
             NotActiveNotifications = value?.SplitEx(",").Select(Function(s) MyExtension.ToInt(s)).ToArray()
         End Set
     End Property

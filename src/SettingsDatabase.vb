@@ -1,4 +1,5 @@
 Imports System.Windows
+Imports Newtonsoft.Json
 Imports SQLite
 
 Public Class SettingsDB
@@ -6,6 +7,8 @@ Public Class SettingsDB
     <PrimaryKey>
     Public Property Id As Integer
     Public Property Name As String = ""
+    ' Left out of the JSON, so a saved Value does not hold the one saved before it.
+    <JsonIgnore>
     Public Property Value As String = ""
 
     Public Overridable Sub Apply()
@@ -15,8 +18,8 @@ Public Class SettingsDB
     Public Overridable Sub Save()
     End Sub
 
-    Public Async Sub Setup(o As SettingsDB)
-        Value = Await MyJsonConvert.SerializeObjectAsync(o)
+    Public Sub Setup(o As SettingsDB)
+        Value = JsonConvert.SerializeObject(o)
     End Sub
 End Class
 
@@ -24,7 +27,7 @@ Public Class SettingsDBManager
 
     Private Shared _allSettings As New List(Of SettingsDB)
 
-    Public Shared Async Sub InitAll()
+    Public Shared Async Function InitAll() As Task
         _allSettings = New List(Of SettingsDB) From {
             Await GetSetting(Of WindowsStateSettingDB)()
         }
@@ -32,10 +35,11 @@ Public Class SettingsDBManager
         For Each setting In _allSettings
             setting.Apply()
         Next
-    End Sub
+    End Function
 
     Public Shared Async Function GetSetting(Of T As New)() As Task(Of T)
-        Dim db = Await MicroVKDB.Client.Table(Of SettingsDB).Where(Function(s) s.Name = "T").FirstOrDefaultAsync()
+        Dim name = GetType(T).Name
+        Dim db = Await MicroVKDB.Client.Table(Of SettingsDB).Where(Function(s) s.Name = name).FirstOrDefaultAsync()
         Dim obj As T
 
         ' A missing row or an empty Value falls through to the defaults.
@@ -51,19 +55,26 @@ Public Class SettingsDBManager
         Return obj
     End Function
 
-    Public Shared Async Sub SaveAll()
+    ''' <summary>
+    ''' Each setting reads its values on the calling (UI) thread first; the rows are then written
+    ''' off it, so the caller may wait for the task while the program closes.
+    ''' </summary>
+    Public Shared Async Function SaveAll() As Task
+        For Each setting In _allSettings
+            setting.Save()
+        Next
         For Each setting In _allSettings
             ' InsertOrReplace keys on the Id primary key, so each settings type keeps one row that
             ' is overwritten on every save.
             Await MicroVKDB.Client.InsertOrReplaceAsync(
                 New SettingsDB() With {
                     .Id = setting.Id,
-                    .Name = setting.Name,
+                    .Name = setting.GetType().Name,
                     .Value = setting.Value
                     }
-                )
+                ).ConfigureAwait(False)
         Next
-    End Sub
+    End Function
 
 End Class
 
@@ -87,7 +98,7 @@ Public Class WindowsStateSettingDB
     End Sub
 
     Public Overrides Sub Save()
-        If WindowState <> WindowState.Minimized Then
+        If OtherApi.MyWindow1.WindowState <> WindowState.Minimized Then
             WindowState = OtherApi.MyWindow1.WindowState
         End If
 
