@@ -17,7 +17,20 @@ Public Class GamepadManager
 
 End Class
 
+''' <summary>
+''' Plain stand-in for the XInput wrapper (xinput1_4.dll): it answers as a machine that has XInput
+''' and no gamepad connected.
+''' </summary>
 Public Class X
+
+    Public Shared Function IsAvailable() As Boolean
+        Return True
+    End Function
+
+    ''' <summary>The first gamepad, or Nothing when none is connected.</summary>
+    Public Shared Function Gamepad_1() As Gamepad
+        Return Nothing
+    End Function
 
     Public Class Gamepad
         Friend Shared CapabilityFlags As Object

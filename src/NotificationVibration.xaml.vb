@@ -8,6 +8,7 @@ Public NotInheritable Class NotificationVibration
     End Sub
     Private Sub Refresh()
         Dim currentGamepad As Gamepad = GamepadManager.GetGamepad()
+        ErrorTextBlock.Text = ""
         ' The DLL check comes first, so a missing XInput DLL is reported by name rather than as no
         ' device found.
         If (GamepadManager.HasXinputDll()) Then

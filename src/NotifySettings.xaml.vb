@@ -157,9 +157,10 @@ Partial Public NotInheritable Class NotifySettings
 
         If nt Is Nothing Then
             nt = New NoticeSettings() With {.Id = Key}
-            nt.first_name = u.first_name
-            nt.last_name = u.last_name
-            nt.photo = u.photo
+            ' A person not in the user cache and not given as a UserSelect is stored without a name.
+            nt.first_name = u?.first_name
+            nt.last_name = u?.last_name
+            nt.photo = u?.photo
         End If
 
         ' The box codes are kept only while their section is on; otherwise the array is stored as
