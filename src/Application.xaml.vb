@@ -31,6 +31,8 @@ Class Application
         ClipGeometriesHelper.Update()
 
         MainWindow = New MainWindow
+        ' The window opens at the size and state it had when the program last closed.
+        Await SettingsDBManager.InitAll()
         ' Shows the main window, or only the compact dialog a microvk://im?…&compact=1 link asks for.
         ProtocolHandler.ProcessingCommandLineArg(ProtocolHandler.GetQueryString())
         Updater.UpdateManager.CheckUpdate()
@@ -46,6 +48,7 @@ Class Application
 
     Private Sub Application_Exit(sender As Object, e As ExitEventArgs)
         My.Settings.Save()
+        SettingsDBManager.SaveAll().Wait()
         NetworkManager.StopTor()
         TrayIconManager.Close()
         RemoveInstanceMonitor()
