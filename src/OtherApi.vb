@@ -97,6 +97,29 @@ Public Module OtherApi
         Next
     End Sub
 
+    ''' <summary>
+    ''' A pick in the smile panel: a smile goes into the send box the panel was opened from and to
+    ''' the front of the recent smiles; a sticker is sent to that send box's dialog.
+    ''' </summary>
+    Public Async Sub ListBox1_SelectionChanged(sender As Object, e As SelectionChangedEventArgs)
+        Dim list = DirectCast(sender, ListBox)
+        Dim picked = list.SelectedItem
+        If picked Is Nothing Then Return
+        list.SelectedItem = Nothing
+        Dim target = SendControl.ActiveSendControl
+        Dim smile = TryCast(picked, String)
+        If smile IsNot Nothing Then
+            target?.InsertText(smile)
+            Dim recent = OtherLib.SettingSystem.RecentSmiles
+            recent.Remove(smile)
+            recent.Insert(0, smile)
+            MicroVKSetting.SaveSettings("RecentSmiles", recent.ToList())
+        ElseIf target IsNot Nothing AndAlso TypeOf picked Is sticker Then
+            Dim peer = "peer_id=" & Api.Ex.ApiHelper.GetPeerId(target.UserId, target.ChatId) & "&sticker_id=" & DirectCast(picked, sticker).sticker_id
+            Await ApiClient.CurrentClient.Messages.Send(peer, "", "", "", "", "")
+        End If
+    End Sub
+
     Public Function IsWindowsNotActive() As Boolean
         Return MyWindow1 Is Nothing OrElse Not MyWindow1.IsActive
     End Function

@@ -39,6 +39,8 @@ Partial Public Class PageMessageUserInfo : Inherits UserControl : Implements ICo
             Else
                 Me.MessagesOptionItemsControl.Visibility = Visibility.Collapsed
             End If
+            ' The box and the button follow the selection, not only the panel's showing.
+            MessagesOptionItemsControl_OnIsVisibleChanged(Me, Nothing)
         End If
     End Sub
 

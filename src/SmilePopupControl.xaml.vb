@@ -2,6 +2,12 @@ Imports System.Windows
 Imports System.Windows.Controls
 
 Public NotInheritable Class SmilePopupControl
+    ''' <summary>The smiles of the "MicroVKSmiles" tab.</summary>
+    Public Shared ReadOnly Property MicroVKSmiles As String() = {
+        "😀", "😃", "😄", "😁", "😆", "😅", "😂", "🙂", "😉", "😊", "😇", "😍", "😘", "😋", "😜", "😎",
+        "🤔", "😐", "😏", "😒", "🙄", "😔", "😢", "😭", "😡", "😱", "😴", "😷", "👍", "👎", "👌", "👏",
+        "🙏", "💪", "❤", "💔", "🔥", "🎉", "🌹", "☕"}
+
     Private _isInit As Boolean
     Private Async Sub UserControl_Loaded(sender As Object, e As RoutedEventArgs)
         ' Loaded can fire again each time the popup is shown; this flag keeps the tabs from being
@@ -9,12 +15,12 @@ Public NotInheritable Class SmilePopupControl
         If _isInit Then Return
         _isInit = True
         Await OtherLib.SettingSystem.UpdateRecentSmiles()
-        If OtherLib.SettingSystem.RecentSmiles?.Count = 0 Then SmileTabControl.SelectedIndex = 1
         'Иконки в панели
         Dim myProduct As New ApiTypes.Product With {.type = "RecentSmiles"}
         OtherLib.SettingSystem.RecentSmilesProducts = myProduct
         SmileTabControl.Items.Add(OtherLib.SettingSystem.RecentSmilesProducts)
         SmileTabControl.Items.Add(New ApiTypes.Product With {.type = "MicroVKSmiles"})
+        If OtherLib.SettingSystem.RecentSmiles?.Count = 0 Then SmileTabControl.SelectedIndex = 1
         ' Store packs come after the two fixed tabs; a Nothing result leaves just those two.
         Dim productList = Await Api.Ex.ApiClients.ApiClient.CurrentClient.Store.GetProducts()
         If productList IsNot Nothing Then

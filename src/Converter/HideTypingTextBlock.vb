@@ -22,7 +22,7 @@ Class HideTypingTextBlock
             tx.Tag = ""
             Return "....."
         Else
-            Return ma.TypingUserName & " " & My.Resources.is_typing & val0
+            Return ma?.TypingUserName & " " & My.Resources.is_typing & val0
         End If
     End Function
 

@@ -18,7 +18,7 @@ Class LastActivityToStringConverter
         Dim user = UserManager.GetUser(id)
         ' Last activity shows only for one-to-one user dialogs. Chats and dialogs without a
         ' positive user id give an empty string.
-        If Not dialog.UserId > 0 OrElse Not dialog.ChatId = 0 Then Return ""
+        If dialog Is Nothing OrElse Not dialog.UserId > 0 OrElse Not dialog.ChatId = 0 Then Return ""
         ' Offline wording depends on the user's sex, or 0 when the user is not cached.
         Dim res As String = If(Not dialog?.LastActivity?.online, (OtherApi.SexToString(My.Resources.LastActyvity1, If(user Is Nothing, 0, user.sex))), (My.Resources.Online & ", " & My.Resources.LastActivity))
         Return res & " " & OtherApi.DataToString(dialog?.LastActivity?.time)

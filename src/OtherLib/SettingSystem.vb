@@ -16,9 +16,8 @@ Namespace OtherLib
         End Property
 
         ''' <summary>
-        ''' The codes of the smiles picked last (as OtherApi.GetVkSmile reads them), newest first,
-        ''' kept in the settings file "RecentSmiles" (MicroVKSetting). The smile list of the
-        ''' "RecentSmiles" tab shows this collection.
+        ''' The smiles picked last, newest first, kept in the settings file "RecentSmiles"
+        ''' (MicroVKSetting). The smile list of the "RecentSmiles" tab shows this collection.
         ''' </summary>
         Public Shared ReadOnly Property RecentSmiles As New ObservableCollection(Of String)
 
