@@ -42,10 +42,10 @@ Public Class NetworkManager
         Call AddError(CType(ex, Exception))
     End Sub
 
-    Public Shared Sub AutoSetupProxy(force As Boolean)
+    Public Shared Function AutoSetupProxy(force As Boolean) As Task
         Dim proxyGenerator As ProxyGenerator = New TorProxy()
-        Call proxyGenerator.UpdateProxy(force)
-    End Sub
+        Return proxyGenerator.UpdateProxy(force)
+    End Function
 
     ''' <summary>
     ''' Mode 1 is a manual proxy with no login. The returned task isn't awaited, so this returns
@@ -60,10 +60,10 @@ Public Class NetworkManager
         Call InitProxy()
     End Sub
 
-    Public Shared Sub InitTor()
+    Public Shared Function InitTor() As Task
         My.Settings.ProxyMode = 2
-        Call InitProxy()
-    End Sub
+        Return InitProxy()
+    End Function
 
     Public Shared Sub StopTor()
         _torSharpProxy?.Stop()
@@ -72,8 +72,14 @@ Public Class NetworkManager
     Public Shared Async Function InitProxy() As Task
         ' Mode 0 leaves the current default proxy unchanged rather than clearing it.
         If My.Settings.ProxyMode > 0 Then
-            Dim webProxy = Await GetWebProxy()
-            WebRequest.DefaultWebProxy = webProxy
+            Try
+                Dim webProxy = Await GetWebProxy()
+                WebRequest.DefaultWebProxy = webProxy
+            Catch ex As Exception
+                ' A proxy or Tor that fails to start goes into the error list.
+                AddError(ex)
+                MetricaManager.ReportError(ex)
+            End Try
         End If
     End Function
 

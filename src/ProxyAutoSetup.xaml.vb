@@ -30,10 +30,10 @@ Public NotInheritable Class ProxyAutoSetup : Inherits UserControl
         StartButton.Visibility = repearedAuto.ToVisibility()
     End Sub
 
-    Private Sub RepairButton_OnClick(sender As Object, e As RoutedEventArgs)
+    Private Async Sub RepairButton_OnClick(sender As Object, e As RoutedEventArgs)
         ProgressPanel.Visibility = Visibility.Visible
         RepairButton.IsEnabled = False
-        NetworkManager.AutoSetupProxy(True)
+        Await NetworkManager.AutoSetupProxy(True)
         RaiseEvent ProxyUpdated()
         Update()
     End Sub

@@ -30,7 +30,7 @@ Public MustInherit Class ProxyGenerator
         Return result
     End Function
 
-    Public Overridable Async Sub UpdateProxy(Optional force As Boolean = False)
+    Public Overridable Async Function UpdateProxy(Optional force As Boolean = False) As Task
         If Not NetworkInterface.GetIsNetworkAvailable() Then Return
         ' At most one fetch per 60 seconds unless forced.
         If Not force AndAlso DateDiff(DateInterval.Second, LastProxyTime, Now) < 60 Then Return
@@ -41,5 +41,5 @@ Public MustInherit Class ProxyGenerator
             NetworkManager.InitProxy(newProxy)
         End If
 
-    End Sub
+    End Function
 End Class

@@ -18,9 +18,9 @@ Public Class TorInstaller
     ''' <param name="zippedToolsDirectory">Путь к папке с архивом</param>
     Public Shared Sub Install(ByVal zippedToolsDirectory As String)
         Try
-            ' The source "Tor" is resolved against the current working directory, and the copy
-            ' goes into zippedToolsDirectory.
-            FileSystem.CopyDirectory("Tor", zippedToolsDirectory, UIOption.OnlyErrorDialogs)
+            ' The bundled "Tor" folder beside the program, whatever the working directory, is copied
+            ' into zippedToolsDirectory.
+            FileSystem.CopyDirectory(SourcePath, zippedToolsDirectory, UIOption.OnlyErrorDialogs)
             ' This is reached only if the copy did not throw. On failure the error is reported and
             ' the flag keeps its old value.
             My.Settings.TorInstalled = True

@@ -4,10 +4,10 @@ Public Class TorProxy
     Inherits ProxyGenerator
     Public Overrides Property Url As String = "https://www.torproject.org/"
 
-    Public Overrides Sub UpdateProxy(Optional force As Boolean = False)
+    Public Overrides Function UpdateProxy(Optional force As Boolean = False) As Task
         My.Settings.ProxyMode = 2
-        NetworkManager.InitTor()
-    End Sub
+        Return NetworkManager.InitTor()
+    End Function
 
     Public Overrides Function ToProxy(result As String) As Task(Of Proxy)
         Throw New NotImplementedException()
