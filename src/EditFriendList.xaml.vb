@@ -36,8 +36,8 @@ Public NotInheritable Class EditFriendList
         _listId = e.Fragment.GetIntParameter("id")
         Dim s = (Await ApiClient.CurrentClient.Friends.Get("", "", "", Nothing, "", _listId, "hints"))?.items
         FriendSelectControl1.SetSelectedUsers(s.ToObservableCollection)
-        ' The name arrives URL-encoded in the fragment and is decoded for display.
-        ListNameTextBox.Text = e.Fragment.GetParameter("name").UrlDecode
+        ' GetParameter already URL-decodes the name.
+        ListNameTextBox.Text = e.Fragment.GetParameter("name")
 
     End Sub
 

@@ -73,7 +73,7 @@ Partial Public Class FriendSelectControl
         If selectControlSource IsNot Nothing Then
             ' Assigning by key rather than Add keeps one entry per id, and ticking the same person
             ' again does not throw.
-            FriendDictionary(selectControlSource.id) = selectControlSource
+            FriendDictionary(If(selectControlSource.chat_id > 0, selectControlSource.chat_id, selectControlSource.id)) = selectControlSource
 
             SelectedCountRun.Text = FriendDictionary.Count.ToString()
         End If
@@ -86,7 +86,7 @@ Partial Public Class FriendSelectControl
         FriendsViewListBox1.SelectedItem = selectControlSource
 
         If selectControlSource IsNot Nothing Then
-            FriendDictionary.Remove(selectControlSource.id)
+            FriendDictionary.Remove(If(selectControlSource.chat_id > 0, selectControlSource.chat_id, selectControlSource.id))
 
             SelectedCountRun.Text = FriendDictionary.Count.ToString()
         End If
@@ -101,10 +101,13 @@ Partial Public Class FriendSelectControl
     End Sub
     'Метод для назначения готовых списков из кэша
     Public Sub SetSelectedUsers(users As List(Of ApiTypes.UserSelect))
+        ' The list given is also the baseline an edit is compared against (EditFriendList).
+        FriendsList1 = users.ToObservableCollection()
         If users IsNot Nothing Then
             FriendsViewListBox1.ItemsSource = users
             ' ToDictionary throws on a duplicate key. The key is chat_id when it is positive,
-            ' otherwise id, so two entries with the same key cannot be loaded.
+            ' otherwise id, as ticking and unticking use it; two entries with the same key cannot
+            ' be loaded.
             FriendDictionary = users.ToDictionary(Function([select]) If([select].chat_id > 0, [select].chat_id, [select].id))
         Else
             FriendsViewListBox1.ItemsSource = Nothing

@@ -30,7 +30,8 @@ Namespace Api
 
         Public Async Function EditList(name As String, list_id As Integer, add_user_ids As List(Of Integer), delete_user_ids As List(Of Integer)) As Task(Of Integer)
             ' Ids are sent comma-joined, so a list of 5 and 9 goes out as "5,9".
-            Return Await MicroVkApi.GetResponse(Of Integer)("friends.editList", {{"name", name}, {"list_id", list_id.ToString}, {"add_user_ids", add_user_ids.Join(",")}, {"delete_user_ids", delete_user_ids.Join(",")}}, False, 0)
+            ' The name is encoded like every text the user types, so "&" or "+" in it arrive as typed.
+            Return Await MicroVkApi.GetResponse(Of Integer)("friends.editList", {{"name", name.UrlEncode()}, {"list_id", list_id.ToString}, {"add_user_ids", add_user_ids.Join(",")}, {"delete_user_ids", delete_user_ids.Join(",")}}, False, 0)
         End Function
 
         Public Async Function Search(q As String) As Task(Of VKList(Of ApiTypes.user))
