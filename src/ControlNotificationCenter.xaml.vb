@@ -22,8 +22,12 @@ Partial Public Class ControlNotificationCenter
 
     End Sub
 
+    ''' <summary>Keeps the rows that hold the search text in any column, in any case.</summary>
     Private Sub SearchTextBox_OnTextChanged(sender As Object, e As TextChangedEventArgs)
-
+        If DataGrid1.ItemsSource Is Nothing Then Return
+        Dim text = SearchTextBox1.Text
+        CollectionViewSource.GetDefaultView(DataGrid1.ItemsSource).Filter =
+            Function(item) item.GetType().GetProperties().Any(Function(p) If(p.GetValue(item)?.ToString(), "").IndexOf(text, StringComparison.CurrentCultureIgnoreCase) >= 0)
     End Sub
 
     Private Sub SearchTextBox1_OnInitialized(sender As Object, e As EventArgs)

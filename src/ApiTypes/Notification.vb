@@ -55,10 +55,10 @@ Public Class Notification
                 Case NotificationType.friend_accepted 'Someone accepted your friend request
                 Case NotificationType.mention 'Someone mentioned you in a post
                 Case NotificationType.mention_comments 'Someone mentioned you in a comment
-                    ' Both parent and feedback must already hold payloads when the type becomes
-                    ' mention_comments, since converting a missing payload throws here.
-                    parent_post = parent.ToObject(Of parent_post)()
-                    feedback_comment = feedback.ToObject(Of comment)()
+                    ' A payload not read yet converts to Nothing here; OnDeserialized converts again
+                    ' once the whole item is read, whatever the order of its JSON fields.
+                    parent_post = parent?.ToObject(Of parent_post)()
+                    feedback_comment = feedback?.ToObject(Of comment)()
 
                 Case NotificationType.wall 'New post on your wall
                 Case NotificationType.wall_publish 'New post is pending approval on your wall
@@ -91,6 +91,11 @@ Public Class Notification
             _type1 = value
         End Set
     End Property
+
+    <Runtime.Serialization.OnDeserialized>
+    Private Sub OnDeserialized(context As Runtime.Serialization.StreamingContext)
+        type = type
+    End Sub
 
     Public Property feedback_comment As comment
 
