@@ -70,10 +70,10 @@ Public Class LongPollTests
     Public Sub ReadEventsMarkTheMessagesRead()
         Dim dialog = OpenDialog(303, 0,
             New message With {.id = 1, .out = True}, New message With {.id = 2, .out = True},
-            New message With {.id = 3}, New message With {.id = 4}, New message With {.id = 5})
+            New message With {.id = 3}, New message With {.id = 4}, New message With {.id = 5, .out = True})
         dialog.unread = 3
 
-        Dim popUps = Apply("[[7,303,1],[6,303,4],[3,5,1,303],[3,2,8,303]]")
+        Dim popUps = Apply("[[7,303,1],[6,303,4],[3,5,1,303],[3,2,8,303],[3,3,1,303]]")
 
         Assert.Equal({True, False, True, True, True}, dialog.items.Select(Function(m) m.read_state))
         Assert.Equal(0, dialog.unread)

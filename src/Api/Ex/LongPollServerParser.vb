@@ -118,6 +118,8 @@ Namespace Api.Ex
                     If Not e.flags.HasFlag(Api.Messages.MessageFlags.Unread) Then Return Nothing
                     Dim message = dialog?.items?.FirstOrDefault(Function(m) m.id = e.message_id)
                     If message IsNot Nothing Then message.read_state = True
+                    ' The pop-up tells of one's own message read; reading an incoming one makes none.
+                    If message IsNot Nothing AndAlso Not message.out Then Return Nothing
                     Return New NotificationModel With {
                         .type = MicroVKTypes.NotificationType.MessageDelete, .user_id = e.user_id, .chat_id = e.chat_id,
                         .text = message?.text, .Message = message, .tag = ApiHelper.GetFragment(e.user_id, e.chat_id)}
