@@ -1,7 +1,7 @@
 Imports System.Windows.Controls
 Imports System.Windows
 
-Imports MicroVK.types
+Imports MicroVK.ApiTypes
 Imports MicroVK.Api.Enums
 
 Namespace DataTemplateSelectors
