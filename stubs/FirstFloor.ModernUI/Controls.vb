@@ -165,13 +165,17 @@ Namespace FirstFloor.ModernUI.Windows.Controls
         End Sub
     End Class
 
-    ''' <summary>A busy indicator: an endless progress bar while IsActive.</summary>
+    ''' <summary>A busy indicator: an endless progress bar, hidden while not IsActive.</summary>
     Public Class ModernProgressRing
         Inherits ProgressBar
 
         Public Shared ReadOnly IsActiveProperty As DependencyProperty =
             DependencyProperty.Register("IsActive", GetType(Boolean), GetType(ModernProgressRing),
-                                        New PropertyMetadata(True, Sub(o, e) DirectCast(o, ModernProgressRing).IsIndeterminate = CBool(e.NewValue)))
+                                        New PropertyMetadata(True, Sub(o, e)
+                                                                       Dim ring = DirectCast(o, ModernProgressRing)
+                                                                       ring.IsIndeterminate = CBool(e.NewValue)
+                                                                       ring.Visibility = If(CBool(e.NewValue), Visibility.Visible, Visibility.Hidden)
+                                                                   End Sub))
 
         Public Property IsActive As Boolean
             Get
