@@ -35,6 +35,7 @@ Class Application
         Await SettingsDBManager.InitAll()
         ' Shows the main window, or only the compact dialog a microvk://im?…&compact=1 link asks for.
         ProtocolHandler.ProcessingCommandLineArg(ProtocolHandler.GetQueryString())
+        HotKeyManager.InitializeHotkeys()
         Updater.UpdateManager.CheckUpdate()
     End Sub
 

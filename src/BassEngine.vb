@@ -2,6 +2,7 @@ Imports System.ComponentModel
 Imports Un4seen.Bass
 Imports WPFSoundVisualizationLib
 
+Namespace Sample_BASS
 ''' <summary>
 ''' Plays a BASS stream for the visualization controls and builds a 2000-point min-length peak
 ''' overview of the file on a BackgroundWorker.
@@ -9,16 +10,16 @@ Imports WPFSoundVisualizationLib
 Public Class BassEngine
     Implements IWaveformPlayer, ISpectrumPlayer
 
-    Private ReadOnly stream As Integer
+    Private stream As Integer
     Private ReadOnly _maxFft As Integer
     Private Const FftDataSize1 As Integer = 2048
-    Private ReadOnly _sampleFrequency As Integer = 44100
+    Private _sampleFrequency As Integer = 44100
 
     Private _waveformGenerateWorker As BackgroundWorker
     Private _fullLevelData As Single()
     Private Const WaveformCompressedPointCount As Integer = 2000
     Private _pendingWaveformPath As String
-    Private ReadOnly _Path As String
+    Private _Path As String
     Private _waveformData1 As Single()
     Private repeatStart As TimeSpan
     Private inRepeatSet As Boolean
@@ -47,16 +48,70 @@ Public Class BassEngine
         DrawWaveForm()
     End Sub
 
+    Private Shared _deviceReady As Boolean
+
+    ''' <summary>
+    ''' Opens the default output device, once it can be opened, and frees it when app exits. The
+    ''' engine comes back even with no device; it then plays nothing.
+    ''' </summary>
+    Public Shared Function Init(app As Application) As BassEngine
+        If Not _deviceReady Then
+            _deviceReady = Bass.BASS_Init(-1, 44100, BASSInit.BASS_DEVICE_DEFAULT, IntPtr.Zero)
+            If _deviceReady Then AddHandler app.Exit, Sub(sender, e) Bass.BASS_Free()
+        End If
+        Return New BassEngine(0)
+    End Function
+
+    ''' <summary>Plays the file from now on (stopped until Play) and draws its peak overview.</summary>
+    Public Sub OpenFile(path As String)
+        Open(Bass.BASS_StreamCreateFile(path, 0L, 0L, BASSFlag.BASS_DEFAULT))
+        _Path = path
+        If stream <> 0 Then DrawWaveForm()
+    End Sub
+
+    ''' <summary>Plays a track streamed from url from now on (stopped until Play); it has no overview.</summary>
+    Public Sub OpenUrl(url As String)
+        Open(Bass.BASS_StreamCreateURL(url, 0, BASSFlag.BASS_DEFAULT, Nothing, IntPtr.Zero))
+    End Sub
+
+    Private Sub Open(handle As Integer)
+        [Stop]()
+        Bass.BASS_StreamFree(stream)
+        stream = handle
+        Dim info As New BASS_CHANNELINFO()
+        Bass.BASS_ChannelGetInfo(stream, info)
+        _sampleFrequency = info.freq
+        NotifyPropertyChanged("ChannelLength")
+    End Sub
+
+    Public Sub Play()
+        Bass.BASS_ChannelPlay(stream, False)
+        NotifyPropertyChanged("IsPlaying")
+    End Sub
+
+    Public Sub Pause()
+        Bass.BASS_ChannelPause(stream)
+        NotifyPropertyChanged("IsPlaying")
+    End Sub
+
+    ''' <summary>Stops and goes back to the start.</summary>
+    Public Sub [Stop]()
+        Bass.BASS_ChannelStop(stream)
+        Bass.BASS_ChannelSetPosition(stream, 0L)
+        NotifyPropertyChanged("IsPlaying")
+    End Sub
+
     Public Sub DrawWaveForm()
         If _waveformGenerateWorker Is Nothing Then
             _waveformGenerateWorker = New BackgroundWorker()
+            AddHandler _waveformGenerateWorker.DoWork, AddressOf waveformGenerateWorker_DoWork
+            AddHandler _waveformGenerateWorker.RunWorkerCompleted, AddressOf waveformGenerateWorker_RunWorkerCompleted
         End If
-        AddHandler _waveformGenerateWorker.DoWork, AddressOf waveformGenerateWorker_DoWork
-        AddHandler _waveformGenerateWorker.RunWorkerCompleted, AddressOf waveformGenerateWorker_RunWorkerCompleted
         _waveformGenerateWorker.WorkerSupportsCancellation = True
-        ' A running generation is only asked to cancel here. A new run starts on this call
-        ' only if the worker is already idle.
+        ' A running generation is only asked to cancel here, and its completion starts the
+        ' path now open. A new run starts on this call only if the worker is already idle.
         If _waveformGenerateWorker.IsBusy Then
+            _pendingWaveformPath = _Path
             _waveformGenerateWorker.CancelAsync()
         End If
         If Not _waveformGenerateWorker.IsBusy Then
@@ -234,3 +289,4 @@ Public Class BassEngine
     ' INotifyPropertyChanged
     Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
 End Class
+End Namespace

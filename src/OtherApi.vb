@@ -20,6 +20,9 @@ Public Module OtherApi
         MyUser = (Await ApiClient.CurrentClient.Users.Get(userId, "photo_50"))?.FirstOrDefault()
     End Function
 
+    ''' <summary>The audio player the media keys drive, or Nothing while none plays (WindowPlayer).</summary>
+    Public BassPlayer1 As BassPlayer
+
     ''' <summary>True while the captcha dialog is open, so a second captcha request waits for none.</summary>
     Public IsCaptchaShow As Boolean
 

@@ -54,6 +54,7 @@ Public Class SendControl
         Set(value As SendControlType)
             _type = value
             FileUploadControl1.Type = value
+            VoiceMenuItem.Visibility = (value = SendControlType.Messages).ToVisibility()
         End Set
     End Property
 
@@ -88,10 +89,15 @@ Public Class SendControl
         If FileUploadControl1.IsLoadingAny() Then Return
         Dim text = GetText(False)
         Dim attachments = FileUploadControl1.GetAttachmentString()
-        If text = "" AndAlso attachments = "" AndAlso ForwardMessages = "" Then Return
+        Dim voice = ""
+        If VoiceRecorder1.Visibility = Visibility.Visible Then
+            VoiceRecorder1.StopRecord()
+            voice = VoiceRecorder1.File
+        End If
+        If text = "" AndAlso attachments = "" AndAlso ForwardMessages = "" AndAlso voice = "" Then Return
         Select Case Type
             Case SendControlType.Messages
-                Await SendMessageAsync(text, attachments)
+                Await SendMessageAsync(text, attachments, voice)
             Case SendControlType.WallComment
                 Dim settings = CommentSettings1
                 If settings Is Nothing Then Return
@@ -104,24 +110,26 @@ Public Class SendControl
         End Select
         GetText(True)
         FileUploadControl1.Clear()
+        VoiceRecorder1.Close()
         RaiseEvent OnSend()
     End Function
 
     ''' <summary>
     ''' Sends to the dialog. The message itself comes back through the long poll; a failed one is
-    ''' shown in the dialog with what it needs to be sent again.
+    ''' shown in the dialog with what it needs to be sent again; voice is a recording to send as a
+    ''' voice message.
     ''' </summary>
-    Private Async Function SendMessageAsync(text As String, attachments As String) As Task
+    Private Async Function SendMessageAsync(text As String, attachments As String, voice As String) As Task
         Dim peerId = ApiHelper.GetPeerId(UserId, ChatId)
         Dim params = "peer_id=" & peerId
         Dim forward = ForwardMessages
         ForwardMessages = ""
-        Dim reply = Await ApiClient.CurrentClient.Messages.Send(params, text, attachments, forward, "", "")
+        Dim reply = Await ApiClient.CurrentClient.Messages.Send(params, text, attachments, forward, "", voice)
         If reply Is Nothing Then
             ApiClient.CurrentManagers.MessagesManager.GetDialogForPeerId(peerId)?.items?.Add(New ApiTypes.message With {
                 .text = text, .out = True, .from_id = If(OtherApi.MyUser?.id, 0), .peer_id = peerId, .chat_id = ChatId,
                 .date = DateTimeOffset.Now.ToUnixTimeSeconds().ToString(), .IsError = True, .IsSuccessfulSending = False,
-                .Tag = {{"params", params}, {"attachment", attachments}, {"forward_messages", forward}}.ToUrlParameter()})
+                .Tag = {{"params", params}, {"attachment", attachments}, {"forward_messages", forward}, {"audio_msg_file", voice}}.ToUrlParameter()})
             Return
         End If
         NotificationsManager.ShowNotify(New List(Of NotificationModel) From {New NotificationModel With {
@@ -141,6 +149,10 @@ Public Class SendControl
         Dim dialog As New Microsoft.Win32.OpenFileDialog With {.Multiselect = True}
         If Not isDoc Then dialog.Filter = "Изображения" & MicroVKConst.ImgFilters
         If dialog.ShowDialog() = True Then FileUploadControl1.AddFiles(dialog.FileNames, isDoc)
+    End Sub
+
+    Private Sub VoiceMenuItem_OnClick(sender As Object, e As RoutedEventArgs)
+        VoiceRecorder1.Activate()
     End Sub
 
     Private Sub SendSettingButton_OnClick(sender As Object, e As RoutedEventArgs)

@@ -164,6 +164,20 @@ Public NotInheritable Class VoiceRecorder
         End If
     End Sub
 
+    ''' <summary>Ends recording and playback and hides the recorder, ready for the next Activate.</summary>
+    Public Sub Close()
+        StopPlay()
+        Bass.BASS_RecordFree()
+        StopAndPlayCheckBox.IsChecked = False
+        SpectrumAnalyzer1.Visibility = Visibility.Visible
+        WaveformTimeline1.Visibility = Visibility.Collapsed
+        Visibility = Visibility.Collapsed
+    End Sub
+
+    Private Sub CancelButton_OnClick(sender As Object, e As RoutedEventArgs)
+        Close()
+    End Sub
+
     Private Sub VoiceRecorder_OnInitialized(sender As Object, e As EventArgs)
         bassEngine = Sample_BASS.BassEngine.Init(Application.Current)
         SpectrumAnalyzer1.RegisterSoundPlayer(Me)

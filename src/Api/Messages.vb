@@ -1,4 +1,6 @@
 Imports System.Collections.ObjectModel
+Imports System.Net
+Imports System.Text
 Imports MicroVK.Api.Ex
 Imports MicroVK.Api.Ex.ApiClients
 Imports MicroVK.ApiTypes
@@ -31,14 +33,42 @@ Public Class Messages
 
     ''' <summary>
     ''' messages.send. params is a ready "name=value&amp;…" fragment naming the peer (peer_id=…);
-    ''' user_ids sends the same message to several users. The reply is the new message id, or one
-    ''' result per user.
+    ''' user_ids sends the same message to several users; audio_msg_file, a recording, goes with it
+    ''' as a voice message. The reply is the new message id, or one result per user; Nothing when the
+    ''' recording could not be uploaded.
     ''' </summary>
     Public Async Function Send(params As String, message As String, attachment As String, forward_messages As String,
                                user_ids As String, audio_msg_file As String) As Task(Of JToken)
+        If Not audio_msg_file.IsNullOrEmpty() Then
+            Dim voice = Await UploadAudioMessage(audio_msg_file)
+            If voice Is Nothing Then Return Nothing
+            attachment = If(attachment.IsNullOrEmpty(), voice, attachment & "," & voice)
+        End If
         Return Await MicroVkApi.GetResponse(Of JToken)("messages.send",
             {{"", params}, {"message", NetHelper.UrlEncode(message)}, {"attachment", attachment},
              {"forward_messages", forward_messages}, {"user_ids", user_ids}}, False, 0)
+    End Function
+
+    ''' <summary>
+    ''' Uploads a recording as a voice message (docs.getMessagesUploadServer with type
+    ''' audio_message, the upload, then docs.save) and gives its attachment, "doc{owner}_{id}", or
+    ''' Nothing when a step fails.
+    ''' </summary>
+    Private Async Function UploadAudioMessage(file As String) As Task(Of String)
+        Dim server = Await Client.Docs.GetUploadServer("audio_message")
+        If server Is Nothing Then Return Nothing
+        Dim uploaded As ResponseUploadServer
+        Try
+            Using web As New WebClient()
+                uploaded = Await MyJsonConvert.DeserializeObjectAsync(Of ResponseUploadServer)(Encoding.UTF8.GetString(Await web.UploadFileTaskAsync(server.upload_url, file)))
+            End Using
+        Catch ex As Exception
+            NetworkManager.AddError(ex)
+            Return Nothing
+        End Try
+        If uploaded Is Nothing OrElse uploaded.file.IsNullOrEmpty() Then Return Nothing
+        Dim saved = (Await Client.Docs.Save(uploaded.file))?.FirstOrDefault()
+        Return If(saved Is Nothing, Nothing, "doc" & saved.owner_id & "_" & saved.id)
     End Function
 
     ''' <summary>

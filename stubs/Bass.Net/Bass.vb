@@ -13,7 +13,13 @@ Namespace Un4seen.Bass
     End Enum
 
     <Flags>
+    Public Enum BASSInit
+        BASS_DEVICE_DEFAULT = 0
+    End Enum
+
+    <Flags>
     Public Enum BASSFlag
+        BASS_DEFAULT = 0
         BASS_SAMPLE_FLOAT = &H100
         BASS_RECORD_PAUSE = &H8000
         BASS_STREAM_PRESCAN = &H20000
@@ -44,6 +50,9 @@ Namespace Un4seen.Bass
     ''' <summary>Called with each block of recorded sound; returning False stops the recording.</summary>
     Public Delegate Function RECORDPROC(handle As Integer, buffer As IntPtr, length As Integer, user As IntPtr) As Boolean
 
+    ''' <summary>Called with each block of a stream downloaded from a URL.</summary>
+    Public Delegate Sub DOWNLOADPROC(buffer As IntPtr, length As Integer, user As IntPtr)
+
     ''' <summary>What BASS_ChannelGetInfo fills in.</summary>
     Public Class BASS_CHANNELINFO
         ''' <summary>Sample rate in Hz.</summary>
@@ -59,6 +68,17 @@ Namespace Un4seen.Bass
 
         Public Shared Function BASS_ErrorGetCode() As BASSError
             Return _lastError
+        End Function
+
+        ''' <summary>Opens the output device (-1: the default) for playback; False when there is none.</summary>
+        Public Shared Function BASS_Init(device As Integer, freq As Integer, flags As BASSInit, win As IntPtr) As Boolean
+            SetError(BASSError.BASS_ERROR_DEVICE)
+            Return False
+        End Function
+
+        Public Shared Function BASS_Free() As Boolean
+            SetError(BASSError.BASS_ERROR_DEVICE)
+            Return False
         End Function
 
         Public Shared Function BASS_RecordInit(device As Integer) As Boolean
@@ -81,6 +101,12 @@ Namespace Un4seen.Bass
             Return 0
         End Function
 
+        ''' <summary>A stream played as it downloads from url; 0 on error.</summary>
+        Public Shared Function BASS_StreamCreateURL(url As String, offset As Integer, flags As BASSFlag, proc As DOWNLOADPROC, user As IntPtr) As Integer
+            SetError(BASSError.BASS_ERROR_DEVICE)
+            Return 0
+        End Function
+
         Public Shared Function BASS_StreamFree(handle As Integer) As Boolean
             SetError(BASSError.BASS_ERROR_HANDLE)
             Return False
@@ -92,6 +118,16 @@ Namespace Un4seen.Bass
         End Function
 
         Public Shared Function BASS_ChannelPlay(handle As Integer, restart As Boolean) As Boolean
+            SetError(BASSError.BASS_ERROR_HANDLE)
+            Return False
+        End Function
+
+        Public Shared Function BASS_ChannelPause(handle As Integer) As Boolean
+            SetError(BASSError.BASS_ERROR_HANDLE)
+            Return False
+        End Function
+
+        Public Shared Function BASS_ChannelStop(handle As Integer) As Boolean
             SetError(BASSError.BASS_ERROR_HANDLE)
             Return False
         End Function
