@@ -57,10 +57,14 @@ Public Class BassEngine
     Public Shared Function Init(app As Application) As BassEngine
         If Not _deviceReady Then
             _deviceReady = Bass.BASS_Init(-1, 44100, BASSInit.BASS_DEVICE_DEFAULT, IntPtr.Zero)
-            If _deviceReady Then AddHandler app.Exit, Sub(sender, e) Bass.BASS_Free()
+            If _deviceReady Then FreeOnExit(app)
         End If
         Return New BassEngine(0)
     End Function
+
+    Private Shared Sub FreeOnExit(app As Application)
+        AddHandler app.Exit, Sub(sender, e) Bass.BASS_Free()
+    End Sub
 
     ''' <summary>Plays the file from now on (stopped until Play) and draws its peak overview.</summary>
     Public Sub OpenFile(path As String)

@@ -13,12 +13,12 @@ Namespace Api
         ''' <summary>
         ''' Pages are fixed at 100 tracks, so later pages need offsets 100, 200 and so on.
         ''' </summary>
-        Public Async Function [Get](Optional offset As String = "") As Task(Of VKList(Of audio))
-            Return Await MicroVkApi.GetResponse(Of VKList(Of audio))("audio.get", {{"offset", offset}, {"count", "100"}}, False, 0)
+        Public Async Function [Get](Optional offset As String = "") As Task(Of VKList(Of ApiTypes.audio))
+            Return Await MicroVkApi.GetResponse(Of VKList(Of ApiTypes.audio))("audio.get", {{"offset", offset}, {"count", "100"}}, False, 0)
         End Function
 
-        Public Async Function GetById([audios] As String) As Task(Of VKList(Of audio))
-            Return Await MicroVkApi.GetResponse(Of VKList(Of audio))("audio.getById", {{"audios", [audios]}}, False, 0)
+        Public Async Function GetById([audios] As String) As Task(Of VKList(Of ApiTypes.audio))
+            Return Await MicroVkApi.GetResponse(Of VKList(Of ApiTypes.audio))("audio.getById", {{"audios", [audios]}}, False, 0)
         End Function
 
         Public Async Function GetLyrics([lyrics_id] As String) As Task(Of String)
@@ -28,8 +28,8 @@ Namespace Api
             Return lyrics.Item("text").ToString()
         End Function
 
-        Public Async Function [Search](q As String, Optional offset As String = "") As Task(Of VKList(Of audio))
-            Return Await MicroVkApi.GetResponse(Of VKList(Of audio))("audio.search", {{"q", q}, {"auto_complete", "1"}, {"offset", offset}}, False, 0)
+        Public Async Function [Search](q As String, Optional offset As String = "") As Task(Of VKList(Of ApiTypes.audio))
+            Return Await MicroVkApi.GetResponse(Of VKList(Of ApiTypes.audio))("audio.search", {{"q", q}, {"auto_complete", "1"}, {"offset", offset}}, False, 0)
         End Function
 
         Public Async Function Add(audioId As String, ownerId As String) As Task(Of JToken)
@@ -40,8 +40,8 @@ Namespace Api
         ''' Unlike the other list calls, this response is read as a bare track collection, not a
         ''' VKList.
         ''' </summary>
-        Public Async Function GetPopular(Optional [genre_id] As String = "", Optional [only_eng] As String = "", Optional [offset] As String = "") As Task(Of Collections.ObjectModel.ObservableCollection(Of audio))
-            Return Await MicroVkApi.GetResponse(Of Collections.ObjectModel.ObservableCollection(Of audio))("audio.getPopular", {{"genre_id", [genre_id]}, {"only_eng", [only_eng]}, {"offset", [offset]}}, False, 0)
+        Public Async Function GetPopular(Optional [genre_id] As String = "", Optional [only_eng] As String = "", Optional [offset] As String = "") As Task(Of Collections.ObjectModel.ObservableCollection(Of ApiTypes.audio))
+            Return Await MicroVkApi.GetResponse(Of Collections.ObjectModel.ObservableCollection(Of ApiTypes.audio))("audio.getPopular", {{"genre_id", [genre_id]}, {"only_eng", [only_eng]}, {"offset", [offset]}}, False, 0)
         End Function
 
         Public Async Function SetBroadcast(audio As String) As Task(Of JToken)
@@ -49,8 +49,8 @@ Namespace Api
         End Function
 
         Public Async Function GetRecommendations(Optional offset As String = "", Optional target_audio As String = "",
-                                                 Optional shuffle As String = "") As Task(Of VKList(Of audio))
-            Return Await MicroVkApi.GetResponse(Of VKList(Of audio))("audio.getRecommendations", {{"offset", offset}, {"target_audio", target_audio}, {"shuffle", shuffle}}, False, 0)
+                                                 Optional shuffle As String = "") As Task(Of VKList(Of ApiTypes.audio))
+            Return Await MicroVkApi.GetResponse(Of VKList(Of ApiTypes.audio))("audio.getRecommendations", {{"offset", offset}, {"target_audio", target_audio}, {"shuffle", shuffle}}, False, 0)
         End Function
     End Class
 End Namespace

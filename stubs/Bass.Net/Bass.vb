@@ -1,7 +1,8 @@
 ' Stand-in for Bass.Net, the .NET wrapper of the BASS audio library (a native DLL that drives the
 ' sound card), which is not served here. This plain stand-in answers as BASS does on a machine with
-' no audio device: recording cannot start, no stream or recording handle is ever made (0), calls
-' on a handle fail (False, -1, or "stopped") and BASS_ErrorGetCode tells why. No sound is made up.
+' no audio device: neither playback nor recording can start, no stream or recording handle is ever
+' made (0), calls on a handle fail (False, -1, or "stopped") and BASS_ErrorGetCode tells why. No
+' sound is made up.
 Namespace Un4seen.Bass
     ''' <summary>Why the last call on this thread failed (BASS_OK when it did not).</summary>
     Public Enum BASSError
