@@ -1,7 +1,8 @@
 ' Stand-in for Bass.Net, the .NET wrapper of the BASS audio library (a native DLL that drives the
 ' sound card), which is not served here. This plain stand-in answers as BASS does on a machine with
-' no audio device: recording cannot start, no stream or recording handle is ever made (0), calls
-' on a handle fail (False, -1, or "stopped") and BASS_ErrorGetCode tells why. No sound is made up.
+' no audio device: neither playback nor recording can start, no stream or recording handle is ever
+' made (0), calls on a handle fail (False, -1, or "stopped") and BASS_ErrorGetCode tells why. No
+' sound is made up.
 Namespace Un4seen.Bass
     ''' <summary>Why the last call on this thread failed (BASS_OK when it did not).</summary>
     Public Enum BASSError
@@ -13,7 +14,13 @@ Namespace Un4seen.Bass
     End Enum
 
     <Flags>
+    Public Enum BASSInit
+        BASS_DEVICE_DEFAULT = 0
+    End Enum
+
+    <Flags>
     Public Enum BASSFlag
+        BASS_DEFAULT = 0
         BASS_SAMPLE_FLOAT = &H100
         BASS_RECORD_PAUSE = &H8000
         BASS_STREAM_PRESCAN = &H20000
@@ -44,6 +51,9 @@ Namespace Un4seen.Bass
     ''' <summary>Called with each block of recorded sound; returning False stops the recording.</summary>
     Public Delegate Function RECORDPROC(handle As Integer, buffer As IntPtr, length As Integer, user As IntPtr) As Boolean
 
+    ''' <summary>Called with each block of a stream downloaded from a URL.</summary>
+    Public Delegate Sub DOWNLOADPROC(buffer As IntPtr, length As Integer, user As IntPtr)
+
     ''' <summary>What BASS_ChannelGetInfo fills in.</summary>
     Public Class BASS_CHANNELINFO
         ''' <summary>Sample rate in Hz.</summary>
@@ -59,6 +69,17 @@ Namespace Un4seen.Bass
 
         Public Shared Function BASS_ErrorGetCode() As BASSError
             Return _lastError
+        End Function
+
+        ''' <summary>Opens the output device (-1: the default) for playback; False when there is none.</summary>
+        Public Shared Function BASS_Init(device As Integer, freq As Integer, flags As BASSInit, win As IntPtr) As Boolean
+            SetError(BASSError.BASS_ERROR_DEVICE)
+            Return False
+        End Function
+
+        Public Shared Function BASS_Free() As Boolean
+            SetError(BASSError.BASS_ERROR_DEVICE)
+            Return False
         End Function
 
         Public Shared Function BASS_RecordInit(device As Integer) As Boolean
@@ -81,6 +102,12 @@ Namespace Un4seen.Bass
             Return 0
         End Function
 
+        ''' <summary>A stream played as it downloads from url; 0 on error.</summary>
+        Public Shared Function BASS_StreamCreateURL(url As String, offset As Integer, flags As BASSFlag, proc As DOWNLOADPROC, user As IntPtr) As Integer
+            SetError(BASSError.BASS_ERROR_DEVICE)
+            Return 0
+        End Function
+
         Public Shared Function BASS_StreamFree(handle As Integer) As Boolean
             SetError(BASSError.BASS_ERROR_HANDLE)
             Return False
@@ -92,6 +119,16 @@ Namespace Un4seen.Bass
         End Function
 
         Public Shared Function BASS_ChannelPlay(handle As Integer, restart As Boolean) As Boolean
+            SetError(BASSError.BASS_ERROR_HANDLE)
+            Return False
+        End Function
+
+        Public Shared Function BASS_ChannelPause(handle As Integer) As Boolean
+            SetError(BASSError.BASS_ERROR_HANDLE)
+            Return False
+        End Function
+
+        Public Shared Function BASS_ChannelStop(handle As Integer) As Boolean
             SetError(BASSError.BASS_ERROR_HANDLE)
             Return False
         End Function
