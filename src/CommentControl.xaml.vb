@@ -6,7 +6,11 @@ Public NotInheritable Class CommentControl
 
     Private Sub LikeButton_OnClick(sender As Object, e As RoutedEventArgs)
         Dim myComment = TryCast(DataContext, ApiTypes.comment)
-        Api.Ex.ApiClients.ApiClient.CurrentClient.Likes.LikeToggle(myComment.likes, Api.Enums.LikeTypes.comment, myComment.from_id, myComment.id)
+        ' Comment ids are counted per wall (or photo) owner, so the like names that owner, not the
+        ' comment's author.
+        Dim comments = Me.ParentOfType(Of ControlComments)()
+        Api.Ex.ApiClients.ApiClient.CurrentClient.Likes.LikeToggle(myComment.likes, If(comments.type = Api.Enums.NewsTypes.photo, Api.Enums.LikeTypes.photo_comment, Api.Enums.LikeTypes.comment),
+                                                                   comments.CommentSendControl.CommentSettings1.OwnerId, myComment.id)
     End Sub
 
     Private Sub ReplyButton_OnClick(sender As Object, e As RoutedEventArgs)

@@ -9,7 +9,7 @@ Imports MahApps.Metro.Controls
 Partial Public Class ControlAttachments
     Private Sub ListBox_OnMouseLeftButtonDown(sender As Object, e As MouseButtonEventArgs)
         Dim element As FrameworkElement = TryCast(e.OriginalSource, FrameworkElement)
-        Dim index As Integer = 1
+        Dim index As Integer = 0
         ' Only a click whose source element carries an attachment as its DataContext picks the
         ' index; a click on a gap between thumbnails keeps the default.
         If element IsNot Nothing AndAlso TypeOf element.DataContext Is ApiTypes.attachment Then
@@ -29,9 +29,10 @@ Partial Public Class ControlAttachments
 
     Private Sub ControlAttachments_OnContextMenuOpening(sender As Object, e As ContextMenuEventArgs)
         Dim contextObj As Object = (TryCast(e.OriginalSource, FrameworkElement))?.DataContext
-        ' Marking the event handled keeps WPF from opening the context menu declared on this
-        ' control.
-        e.Handled = True
+        ' The menu opens only over a thumbnail, whose attachment is what Properties shows; marking
+        ' the event handled keeps WPF from opening it elsewhere.
+        AttachmentPropertiesControl.attachment = TryCast(contextObj, ApiTypes.attachment)
+        e.Handled = AttachmentPropertiesControl.attachment Is Nothing
     End Sub
 
     Private Sub PropertiesMenuItem_OnClick(sender As Object, e As RoutedEventArgs)

@@ -13,7 +13,7 @@ Public NotInheritable Class CopyAndSaveLinkControl
 
     ''' <summary>
     ''' Change callbacks run only when a value changes, so the default False never reaches the
-    ''' callback and SizeGrid stays visible until ShowSize is set True and then False.
+    ''' callback; SizeGrid starts collapsed in the markup to match it.
     ''' </summary>
     Public Shared ReadOnly ShowSizeProperty As DependencyProperty = DependencyProperty.Register(
         name:="ShowSize",
@@ -57,8 +57,8 @@ Public NotInheritable Class CopyAndSaveLinkControl
             stringOtherType = stringOtherType.SplitEx("/").LastOrDefault
         End If
 
+        TryCast(d, CopyAndSaveLinkControl).FileNameBlock.Text = stringOtherType
         If stringOtherType.IndexOf(".", StringComparison.Ordinal) >= 0 Then
-            TryCast(d, CopyAndSaveLinkControl).FileNameBlock.Text = stringOtherType
 
             ' Only the part after the last dot counts: "archive.tar.gz" shows "GZ".
             Dim ext As String = stringOtherType?.SplitEx(".").LastOrDefault
@@ -66,8 +66,7 @@ Public NotInheritable Class CopyAndSaveLinkControl
                 TryCast(d, CopyAndSaveLinkControl).ExtTextBlock.Text = ext.ToUpper
             End If
         Else
-            ' A name without a dot clears the extension, but FileNameBlock keeps its previous
-            ' text.
+            ' A name without a dot has no extension.
             TryCast(d, CopyAndSaveLinkControl).ExtTextBlock.Text = ""
         End If
     End Sub
@@ -102,7 +101,7 @@ Public NotInheritable Class CopyAndSaveLinkControl
     End Sub
 
     Private Sub SaveButton_OnClick(sender As Object, e As RoutedEventArgs)
-        Dim downloadWindow As New DownloadControl()
+        Dim downloadWindow As New DownloadControl() With {.Url = Url, .FileName = FileName}
         downloadWindow.Show()
     End Sub
 

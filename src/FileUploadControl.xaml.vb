@@ -39,8 +39,8 @@ Public NotInheritable Class FileUploadControl
             Visibility = Visibility.Visible
         Else
             Visibility = Visibility.Collapsed
-            ' With no files left, any running upload is cancelled.
-            _webClient1.CancelAsync()
+            ' With no files left, any running upload is cancelled (there is none before the first).
+            _webClient1?.CancelAsync()
         End If
         delaySendingCheckBox1.Visibility = If(Type = SendControl.SendControlType.Messages, Visibility.Visible, Visibility.Collapsed)
     End Sub
@@ -121,7 +121,7 @@ Public NotInheritable Class FileUploadControl
                     Else
                         fileInfo.IsError = True
                     End If
-                ElseIf MyExtension.IsNullOrEmpty(_uploadPhotoUrl) Then
+                ElseIf Not fileInfo.IsDoc AndAlso MyExtension.IsNullOrEmpty(_uploadPhotoUrl) Then
                     ' For any other control type no server is requested, so the file is marked as
                     ' an error.
                     If Type = SendControl.SendControlType.Messages Then
@@ -160,7 +160,12 @@ Public NotInheritable Class FileUploadControl
         End If
         If e.Error Is Nothing Then
             Dim response = Await MyJsonConvert.DeserializeObjectAsync(Of ApiTypes.ResponseUploadServer)(System.Text.Encoding.UTF8.GetString(e.Result))
-            If response Is Nothing Then Return
+            ' An unreadable reply fails this file, and the queue goes on.
+            If response Is Nothing Then
+                _currentFile.IsError = True
+                UploadImage()
+                Return
+            End If
             If response.error?.Length > 0 Then
                 _currentFile.IsError = True
                 _currentFile.ErrorMessage = response.error

@@ -19,19 +19,17 @@ Public NotInheritable Class MediaViewerControl
         _attachment = TryCast(DataContext, ApiTypes.attachment)
         If _attachment Is Nothing Then Return
 
-        ' One WebClient is reused for every attachment. A transfer still running is cancelled
-        ' before the next one starts.
-        If _webClient Is Nothing Then
+        ' One WebClient is reused while it is free. A transfer still running is cancelled, and the
+        ' next one gets a new client, because a busy one refuses to start another.
+        If _webClient Is Nothing OrElse _webClient.IsBusy Then
+            _webClient?.CancelAsync()
             _webClient = New WebClient()
             AddHandler _webClient.DownloadProgressChanged, AddressOf _webClient_DownloadProgressChanged
             AddHandler _webClient.DownloadFileCompleted, AddressOf _webClient_DownloadFileCompleted
-        Else
-            If _webClient.IsBusy Then
-                _webClient.CancelAsync()
-            End If
         End If
+        If Not IsNullOrEmpty(_attachment.doc.photo_130) Then PreviewImage.Source = New BitmapImage(New Uri(_attachment.doc.photo_130))
         Dim srcUrl As String
-        If _attachment.doc.preview.video Is Nothing Then
+        If _attachment.doc.preview?.video Is Nothing Then
             _fileName = Path.Combine(Path.GetTempPath(), CleanFileName(_attachment.doc.title))
             srcUrl = _attachment.doc.url
         Else
@@ -51,6 +49,8 @@ Public NotInheritable Class MediaViewerControl
     End Sub
 
     Private Sub _webClient_DownloadFileCompleted(sender As Object, e As AsyncCompletedEventArgs)
+        ' A cancelled transfer was for another attachment or for a view that has gone.
+        If e.Cancelled Then Return
         If File.Exists(_fileName + ".tmp") Then
             ' File.Move fails if the target exists, so any old copy is removed first.
             File.Delete(_fileName)

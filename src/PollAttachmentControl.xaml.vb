@@ -42,8 +42,8 @@ Public Class PollAttachmentControl
             End If
         End If
         ' A click checks the radio button directly. Refresh rebuilds the items so IsChecked is
-        ' read again from IsSelected.
-        If isSuccess Then AnswersItemsControl.Items.Refresh()
+        ' read again from IsSelected, also after a vote that failed or was not sent.
+        AnswersItemsControl.Items.Refresh()
         UpdateView()
     End Sub
 End Class

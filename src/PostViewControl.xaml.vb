@@ -38,16 +38,16 @@ Public NotInheritable Class PostViewControl
         If post Is Nothing Then Exit Sub
 
         ApiClient.CurrentClient.Likes _
-            .LikeToggle(post.likes, post.type.CastToEnum(Of Api.Enums.LikeTypes), post.source_id, post.id)
+            .LikeToggle(post.likes, post.type.CastToEnum(Of Api.Enums.LikeTypes), post.owner_id, post.id)
     End Sub
 
     Private Sub ShareButton_OnClick(sender As Object, e As RoutedEventArgs)
         Dim post = TryCast(DataContext, ApiTypes.wall_post)
         If post Is Nothing Then Exit Sub
         ' A "post" type is sent as "wall"; other types keep their own name. Example: type post,
-        ' source_id 5, id 7 gives "wall5_7".
+        ' owner_id 5, id 7 gives "wall5_7".
         SharePostDialog.repost_object =
-            $"{If((post.type.ToString = "post"), "wall", post.type.ToString)}{post.source_id}_{post.id}"
+            $"{If((post.type.ToString = "post"), "wall", post.type.ToString)}{post.owner_id}_{post.id}"
         SharePostDialog.wall_post1 = post
         OtherApi.MyWindow1.ShowFlyout(MahApps.Metro.Controls.Position.Right, "Content/Flyouts/SharePostDialog.xaml", My.Resources.Share, False, 0, True)
     End Sub

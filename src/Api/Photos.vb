@@ -54,11 +54,11 @@ Namespace Api
                                                                      }, False, 0)
         End Function
 
-        Public Async Function GetComments(owner_id As String, photo_id As String) As Task(Of List(Of ApiTypes.comment))
+        Public Async Function GetComments(owner_id As String, photo_id As String, Optional offset As Integer = 0) As Task(Of List(Of ApiTypes.comment))
             ' extended=1 asks for the profiles and groups lists next to the comment items, which
             ' the filling-in step below depends on.
             Dim result = Await MicroVkApi.GetResponse(Of ExVKList(Of ApiTypes.comment))(
-                       "photos.getComments", New [String](,) {{"owner_id", owner_id}, {"photo_id", photo_id}, {"extended", "1"}}, False, 0)
+                       "photos.getComments", New [String](,) {{"owner_id", owner_id}, {"photo_id", photo_id}, {"offset", offset.ToEmptyStringIfZero()}, {"extended", "1"}, {"need_likes", "1"}}, False, 0)
             ' Runs before returning, so the comments already carry author profiles and groups; it
             ' needs the profiles and groups that the extended request returns.
             If result IsNot Nothing Then Ex.ApiHelper.ProcessingComments(result.items, result.profiles, result.groups)

@@ -9,5 +9,6 @@ Namespace Api.Enums
         note
         audio
         video
+        photo_comment
     End Enum
 End Namespace

@@ -57,9 +57,9 @@ Namespace Api.Ex
         ''' Sets optimized_preview on each attachment from the size computed for it.
         ''' </summary>
         Public Shared Sub ProcessingAttachments(attachments As SetDockAttachments)
-            Dim optimized_preview As String = ""
-
             For Each attachment In attachments.attachments
+                ' Each attachment starts without a preview, so a type with none does not keep the one before.
+                Dim optimized_preview As String = ""
                 ' Width must be set first because the video and doc branches below choose by it. A
                 ' video is always 400 wide and so takes the 640 branch, and a doc at 400 takes
                 ' photo_130.

@@ -40,7 +40,8 @@ Partial Public NotInheritable Class ControlComments
                     End If
                     NewCollection = (Await ApiClient.CurrentClient.Wall.GetComments(owner_id, post_id, comOffset, offset, 50)).ToObservableCollection
                 Case NewsTypes.photo
-                    NewCollection = (Await ApiClient.CurrentClient.Photos.GetComments(owner_id, post_id)).ToObservableCollection
+                    ' Photo comments page by count: the next page starts after those already shown.
+                    NewCollection = (Await ApiClient.CurrentClient.Photos.GetComments(owner_id, post_id, If(_commentsCollection?.Count, 0))).ToObservableCollection
             End Select
             If NewCollection IsNot Nothing Then
                 ' Created only when a load returns a result, so later results append to the same
@@ -83,7 +84,7 @@ Partial Public NotInheritable Class ControlComments
 
     Private isLoading As Boolean
 
-    Private type As Api.Enums.NewsTypes
+    Friend type As Api.Enums.NewsTypes
     Private owner_id, post_id As String
     Public Sub OnFragmentNavigation(ByVal e As FragmentNavigationEventArgs) Implements IContent.OnFragmentNavigation
 
