@@ -19,6 +19,8 @@ Public NotInheritable Class AttachmentPropertiesControl
     End Sub
 
     Public Sub OnFragmentNavigation(e As FragmentNavigationEventArgs) Implements IContent.OnFragmentNavigation
+        ' Opened again while shown, the page gets only a new fragment, and shows the attachment set now.
+        ViewContentControl.Content = attachment
     End Sub
 
 
