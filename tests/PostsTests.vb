@@ -89,7 +89,11 @@ Public Class PostsTests
             Dim likes As New likes With {.count = 2}
 
             ApiClient.CurrentClient.Likes.LikeToggle(likes, LikeTypes.post, 5, 7)
-            Await WaitFor(Function() server.Requests.Any(Function(r) r.Key = "likes.add"))
+            Await WaitFor(Function()
+                              SyncLock server.Requests
+                                  Return server.Requests.Any(Function(r) r.Key = "likes.add")
+                              End SyncLock
+                          End Function)
             Await Task.Delay(200)
 
             Assert.False(likes.user_likes)
