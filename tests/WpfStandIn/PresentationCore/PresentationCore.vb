@@ -35,6 +35,9 @@ Namespace System.Windows
     End Class
     Public Class TextDecorations
     End Class
+    Public Enum TextTrimming
+        None
+    End Enum
     Public Enum TextWrapping
         None
     End Enum
@@ -51,6 +54,8 @@ Namespace System.Windows.Input
     Public Class KeyEventArgs
     End Class
     Public Delegate Sub KeyEventHandler()
+    Public Class Keyboard
+    End Class
     Public Class MouseButtonEventArgs
     End Class
     Public Delegate Sub MouseButtonEventHandler()

@@ -3,6 +3,17 @@
 ' the stubs and the tests refer to, so that classes holding such fields load. Each keeps the real
 ' kind (class, structure, enum …). Built delay-signed with the WPF public key (wpf.pub).
 
+Namespace Microsoft.Win32
+    Public Class CommonDialog
+    End Class
+    Public Class FileDialog
+    End Class
+    Public Class OpenFileDialog
+    End Class
+    Public Class SaveFileDialog
+    End Class
+End Namespace
+
 Namespace System.ComponentModel
     Public Class DesignerProperties
     End Class
@@ -82,6 +93,9 @@ Namespace System.Windows.Controls
     End Class
     Public Class ContextMenu
     End Class
+    Public Class ContextMenuEventArgs
+    End Class
+    Public Delegate Sub ContextMenuEventHandler()
     Public Class Control
     End Class
     Public Class ControlTemplate
@@ -100,6 +114,8 @@ Namespace System.Windows.Controls
     Public Class Grid
     End Class
     Public Class HeaderedContentControl
+    End Class
+    Public Class HeaderedItemsControl
     End Class
     Public Class Image
     End Class
@@ -188,6 +204,8 @@ Namespace System.Windows.Controls.Primitives
     End Class
     Public Class RangeBase
     End Class
+    Public Class ScrollBar
+    End Class
     Public Class Selector
     End Class
     Public Class TextBoxBase
@@ -203,7 +221,11 @@ Namespace System.Windows.Data
     End Class
     Public Class BindingExpressionBase
     End Class
+    Public Class BindingOperations
+    End Class
     Public Class CollectionView
+    End Class
+    Public Class CollectionViewSource
     End Class
     Public Interface IMultiValueConverter
         Function Convert(values As Object(), targetType As Type, parameter As Object, culture As Globalization.CultureInfo) As Object
@@ -238,6 +260,10 @@ Namespace System.Windows.Documents
     End Class
     Public Class TextElementCollection(Of T0)
     End Class
+    Public Class TextPointer
+    End Class
+    Public Class TextRange
+    End Class
 End Namespace
 
 Namespace System.Windows.Interop
@@ -266,6 +292,8 @@ End Namespace
 
 Namespace System.Windows.Shapes
     Public Class Path
+    End Class
+    Public Class Rectangle
     End Class
     Public Class Shape
     End Class
