@@ -1,6 +1,10 @@
 Imports MicroVK.Updater
 
+<Collection("VkApi")>
 Public Class UpdaterTests
+    ' Octokit reaches a server other than api.github.com under api/v3, as a GitHub Enterprise.
+    Private Const ReleasesPath = "/api/v3/repos/Telvorio/MicroVK/releases"
+
     ''' <summary>The releases newest first, as GitHub lists them: the installer beside an archive.</summary>
     Private Shared Function Releases(tag As String) As String
         Return "[{""tag_name"":""" & tag & """,""body"":""Исправлены ошибки"",""assets"":[" &
@@ -11,13 +15,14 @@ Public Class UpdaterTests
 
     <Fact>
     Public Async Function InnoSetupCheckOffersTheNewestReleaseAndItsInstaller() As Task
-        Using server As New GitHubServer(Releases("99.1.0"))
-            InnoSetup.BaseAddress = server.Url
+        Using server As New VkServer
+            server.Answer(ReleasesPath, Releases("99.1.0"))
+            InnoSetup.BaseAddress = New Uri(server.Url & "/")
             Dim updater As New InnoSetup
 
             Await updater.Check(False)
 
-            Assert.EndsWith("/repos/Telvorio/MicroVK/releases", server.Paths.Single())
+            Assert.Equal(ReleasesPath, server.Requests.Single().Key)
             Assert.True(updater.UpdateInfo.UpdateAvailable)
             Assert.Equal(New Version(99, 1, 0), updater.UpdateInfo.RemoteAppVersion)
             Assert.Equal("MicroVK-setup.exe", updater.UpdateInfo.exeFile.Name)
@@ -28,8 +33,9 @@ Public Class UpdaterTests
 
     <Fact>
     Public Async Function InnoSetupReleaseOfTheInstalledVersionIsNotOffered() As Task
-        Using server As New GitHubServer(Releases(DeploymentManager.RawVersion.ToString()))
-            InnoSetup.BaseAddress = server.Url
+        Using server As New VkServer
+            server.Answer(ReleasesPath, Releases(DeploymentManager.RawVersion.ToString()))
+            InnoSetup.BaseAddress = New Uri(server.Url & "/")
             Dim updater As New InnoSetup
 
             Await updater.Check(False)

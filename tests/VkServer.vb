@@ -3,7 +3,8 @@ Imports System.Text
 Imports System.Threading
 
 ''' <summary>
-''' A VK API server for the tests on 127.0.0.1: each method answers with the JSON the test gives,
+''' A VK API server for the tests on 127.0.0.1 (also standing for the GitHub releases endpoint):
+''' each method or path answers with the JSON the test gives,
 ''' and every request's method and form body are kept for the test to read.
 ''' </summary>
 Public Class VkServer
