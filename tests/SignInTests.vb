@@ -16,6 +16,7 @@ Public Class SignInTests
                 Dim form = server.Form("users.get")
                 Assert.Equal("7", form("user_ids"))
                 Assert.Equal("t7", form("access_token"))
+                Assert.Equal("5.80", form("v"))
             Finally
                 Global.MicroVK.My.Settings.AccessToken = ""
                 ApiClient.CurrentClient.MicroVkApi.AccessToken = ""
