@@ -50,6 +50,7 @@ Class Application
     Private Sub Application_Exit(sender As Object, e As ExitEventArgs)
         My.Settings.Save()
         SettingsDBManager.SaveAll().Wait()
+        ApiClient.CurrentClient.LongPollServerParser.Stop()
         NetworkManager.StopTor()
         TrayIconManager.Close()
         RemoveInstanceMonitor()
