@@ -1,8 +1,10 @@
+Imports FirstFloor.ModernUI.Windows.Navigation
 Imports MahApps.Metro.Controls
 
 ''' <summary>
 ''' The main window: the page frame (ContentSource), the side flyout that shows one page at a time
-''' with its back history in NavigationManager, and the update button.
+''' with its back history in NavigationManager, the links to the pages, the notification bell, the 2048
+''' button and the update button.
 ''' </summary>
 Public Class MainWindow
     Private Const DefaultFlyoutWidth As Integer = 400
@@ -45,6 +47,8 @@ Public Class MainWindow
     Public Sub BellChangeStatus(status As Integer)
         NotificationsManager.IsBellOff = status = 1
         NotificationsManager.IsBellSleep = status = 2
+        BellButton.Content = If(status = 1, "Уведомления выкл.",
+                                If(status = 2, "Уведомления выкл. до " & NotificationsManager.BellSleepTime.ToString("HH:mm"), "Уведомления"))
     End Sub
 
     Protected Overrides Sub OnActivated(e As EventArgs)
@@ -52,6 +56,32 @@ Public Class MainWindow
         ' The new-message marks are for messages that came while the window was not active.
         TaskbarItemInfo.ProgressValue = 0
         TrayIconManager.SetUnreadTaskBarEvent(0)
+    End Sub
+
+    Private Sub ContentFrame_OnNavigated(sender As Object, e As NavigationEventArgs)
+        ' Signed in means a token: StartPage has none (InitPage clears it), and InitPage is still
+        ' checking a saved one.
+        LinksPanel.Visibility = (My.Settings.AccessToken <> "" AndAlso Not TypeOf ContentFrame.Content Is InitPage).ToVisibility()
+    End Sub
+
+    ''' <summary>The links and the bell's notification centres open the page their Tag names.</summary>
+    Private Sub LinkButton_OnClick(sender As Object, e As RoutedEventArgs)
+        ContentSource = New Uri(CStr(DirectCast(sender, FrameworkElement).Tag), UriKind.RelativeOrAbsolute)
+    End Sub
+
+    Private Sub BellButton_OnClick(sender As Object, e As RoutedEventArgs)
+        BellButton.ContextMenu.IsOpen = True
+    End Sub
+
+    Private Sub BellMenuItem_OnClick(sender As Object, e As RoutedEventArgs)
+        Dim status = CInt(DirectCast(sender, MenuItem).Tag)
+        If status = 2 Then NotificationsManager.BellSleepTime = Now.AddHours(1)
+        BellChangeStatus(status)
+    End Sub
+
+    Private Sub Game2048Button_OnClick(sender As Object, e As RoutedEventArgs)
+        ' As the microvk://2048 link opens it (ProtocolHandler).
+        ShowFlyout(Position.Right, "2048/Game2048.xaml", My.Resources.Game, True, 0, False)
     End Sub
 
     Private Sub UpdateButton_OnClick(sender As Object, e As RoutedEventArgs)
