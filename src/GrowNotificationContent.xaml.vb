@@ -159,7 +159,7 @@ Partial Public Class GrowNotificationContent
 
     Private Async Sub ContextMenu_OnOpened(sender As Object, e As RoutedEventArgs)
         Dim notify = TryCast(TryCast(sender, ContextMenu).Tag, GrowlNotification)
-        Dim id = notify.UserId.ToString()
+        Dim id = RuleKey(notify)
         Dim q = Await MicroVKDB.Client.Table(Of NoticeSettings).Where(Function(s) s.Id = id).FirstOrDefaultAsync
         If q IsNot Nothing Then
             ' An item is checked only when its flag is set and this event type is in the matching
@@ -174,10 +174,25 @@ Partial Public Class GrowNotificationContent
         End If
     End Sub
 
+    ''' <summary>The card's message when it came from a group chat, else Nothing.</summary>
+    Private Shared Function ChatOf(notify As GrowlNotification) As MicroVKTypes.NotificationModel
+        Dim model = TryCast(TryCast(notify.Content, FrameworkElement)?.DataContext, MicroVKTypes.NotificationModel)
+        Return If(model?.chat_id > 0, model, Nothing)
+    End Function
+
+    ''' <summary>
+    ''' The key of the card's rule, as ShowNotify looks it up: "c" plus the chat id for a chat's
+    ''' pop-up, the sender's user id otherwise.
+    ''' </summary>
+    Private Shared Function RuleKey(notify As GrowlNotification) As String
+        Dim chat = ChatOf(notify)
+        Return If(chat IsNot Nothing, "c" & chat.chat_id, notify.UserId.ToString())
+    End Function
+
     Private Shared Async Sub UpdateList(sender As Object, isFavorite As Boolean)
         Dim btn = TryCast(sender, MenuItem)
         Dim notify = TryCast(TryCast(btn.Parent, ContextMenu).Tag, GrowlNotification)
-        Dim id = notify.UserId.ToString()
+        Dim id = RuleKey(notify)
         Dim notice = Await MicroVKDB.Client.Table(Of NoticeSettings).Where(Function(s) s.Id = id).FirstOrDefaultAsync
         ' This keeps whether a row already existed, which decides between Update and Insert below.
         Dim temp = notice
@@ -229,7 +244,11 @@ Partial Public Class GrowNotificationContent
                 notice.Ignore = False
             End If
         End If
-        Dim user = TryCast(New Converter.ConverterUserGet().Convert(id, GetType(String), Nothing, Nothing), ApiTypes.user)
+        Dim chat = ChatOf(notify)
+        ' A group chat has no user record: its title and the camera image stand in, as on the
+        ' per-contact page.
+        Dim user = If(chat IsNot Nothing, New ApiTypes.user With {.first_name = chat.title, .photo = "https://vk.com/images/camera_50.png"},
+                      TryCast(New Converter.ConverterUserGet().Convert(id, GetType(String), Nothing, Nothing), ApiTypes.user))
         ' If the user lookup returns Nothing, no change is saved.
         If user IsNot Nothing Then
             notice.Id = id

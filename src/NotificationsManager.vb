@@ -51,6 +51,11 @@ Public Class NotificationsManager
     Public Shared Async Sub ShowNotify(ByVal a As List(Of NotificationModel), Optional ByVal isIgnoreSetting As Boolean = False, Optional ByVal fromNotify As Boolean = False)
         Dim currentTime = Now
 
+        ' The time is set before the batch is stored, so every history row has it.
+        For Each notification In a
+            notification.date = currentTime.ToString("HH:mm:ss  dd.MM.yy")
+        Next
+
         ' Every batch goes into history and the database before do-not-disturb or any filter, so
         ' muted notifications are still recorded.
         AddRangeToDB(a)
@@ -71,7 +76,6 @@ Public Class NotificationsManager
             ' The counter wraps to 0 at Integer.MaxValue, so the next increment cannot overflow.
             If GrowlNotifications1.IndexCounter = Integer.MaxValue Then GrowlNotifications1.IndexCounter = 0
 
-            notification.date = currentTime.ToString("HH:mm:ss  dd.MM.yy")
             ' The per-type switch is read by name, e.g. type 3 reads "Notification3"; a type with
             ' no switch counts as off. isIgnoreSetting forces it on.
             Dim Notify As Boolean = My.Settings.PropertyValues("Notification" & notification.type)?.PropertyValue OrElse isIgnoreSetting

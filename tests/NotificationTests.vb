@@ -52,6 +52,24 @@ Public Class NotificationHistoryTests
         Assert.Equal(Global.MicroVK.My.Resources.unknown, rows(1).from_name)
         Assert.Equal(9, rows(1).ChatId)
     End Function
+
+    <Fact>
+    Public Async Function APopUpBatchIsStoredWithItsTimeEvenWhileDoNotDisturbHolds() As Task
+        Await TestDb.Open()
+        NotificationsManager.IsBellOff = True
+        NotificationsManager.ShowNotify(New List(Of NotificationModel) From {New NotificationModel With {.type = 4, .user_id = 4103, .text = "Тихо"}})
+
+        Dim rows As List(Of NotificationDB) = Nothing
+        For i = 1 To 100
+            rows = Await MicroVKDB.Client.Table(Of NotificationDB)().Where(Function(r) r.UserId = 4103).ToListAsync()
+            If rows.Any() Then Exit For
+            Await Task.Delay(50)
+        Next
+        NotificationsManager.IsBellOff = False
+
+        Assert.Equal("Тихо", rows.Single().Text)
+        Assert.Matches("^\d\d:\d\d:\d\d  \d\d\.\d\d\.\d\d$", rows.Single().Date)
+    End Function
 End Class
 
 ''' <summary>The settings each pop-up type is read by, and its label.</summary>

@@ -21,6 +21,10 @@ End Namespace
 
 Namespace System.Windows
     Public Class Application
+        ' Called by each generated InitializeComponent (a pop-up window the notifications hold): the
+        ' view is not built here.
+        Public Shared Sub LoadComponent(component As Object, resourceLocator As Uri)
+        End Sub
     End Class
     Public Structure CornerRadius
         Private _value As Integer
@@ -33,6 +37,7 @@ Namespace System.Windows
     End Class
     Public Delegate Sub ExitEventHandler()
     Public Class FrameworkElement
+        Public Property DataContext As Object
     End Class
     Public Class FrameworkElementFactory
     End Class
@@ -65,6 +70,7 @@ Namespace System.Windows
         None
     End Enum
     Public Class Window
+        Public Property TaskbarItemInfo As Shell.TaskbarItemInfo
     End Class
     Public Class WindowCollection
     End Class
@@ -301,6 +307,7 @@ End Namespace
 
 Namespace System.Windows.Shell
     Public Class TaskbarItemInfo
+        Public Property ProgressValue As Double
     End Class
     Public Class WindowChrome
     End Class
