@@ -58,7 +58,11 @@ Public Class PageMessage
             AddHandler closeItem.Click, Sub() Manager.CloseDialog(userId, chatId)
             Dim closeOthersItem As New MenuItem With {.Header = "Закрыть остальные"}
             AddHandler closeOthersItem.Click, Sub() Manager.CloseOtherDialog(userId, chatId)
-            tab.ContextMenu = New ContextMenu With {.ItemsSource = {closeItem, closeOthersItem}}
+            Dim shortcutItem As New MenuItem With {.Header = "Ярлык на рабочий стол"}
+            AddHandler shortcutItem.Click, Sub() ProtocolHandler.UrlShortcutToDesktop(title, "microvk://im?sel=" & If(chatId = 0, userId.ToString, "c" & chatId),
+                If(chatId = 0, New Converter.ConverterGetPhoto().Convert(userId, GetType(String), Nothing, Nothing), conversation?.conversation.chat_settings?.photo?.photo_50),
+                ApiHelper.GetPeerId(userId, chatId).ToString)
+            tab.ContextMenu = New ContextMenu With {.ItemsSource = {closeItem, closeOthersItem, shortcutItem}}
             DialogsTabControl.Items.Add(tab)
         End If
         If Not forwardMessages.IsNullOrEmpty() Then DirectCast(tab.Content, DialogView).SendControl1.ForwardMessages = forwardMessages.TrimEnd(","c)
