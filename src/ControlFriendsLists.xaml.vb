@@ -81,4 +81,24 @@ Public NotInheritable Class ControlFriendsLists
                                                                        selecteditem.id, "name"))?.items 'содержимое списока друзей 
     End Sub
 
+    Private Sub EditMenuItem_OnClick(sender As Object, e As RoutedEventArgs)
+        Dim list = DirectCast(DirectCast(sender, MenuItem).DataContext, FriendListItem)
+        OtherApi.MyWindow1.ShowFlyout(MahApps.Metro.Controls.Position.Right, "EditFriendList.xaml#" & {{"id", list.id.ToString}, {"name", list.name}}.ToUrlParameter(),
+                                      "Изменить список", False, 0, True)
+        ' EditFriendList closes the flyout when it has saved; the lists are read again then.
+        RemoveHandler OtherApi.MyWindow1.Flyout1.IsOpenChanged, AddressOf Flyout1_OnIsOpenChanged
+        AddHandler OtherApi.MyWindow1.Flyout1.IsOpenChanged, AddressOf Flyout1_OnIsOpenChanged
+    End Sub
+
+    Private Async Sub Flyout1_OnIsOpenChanged(sender As Object, e As RoutedEventArgs)
+        If OtherApi.MyWindow1.Flyout1.IsOpen Then Return
+        RemoveHandler OtherApi.MyWindow1.Flyout1.IsOpenChanged, AddressOf Flyout1_OnIsOpenChanged
+        ' The list shown stays selected, and its friends are loaded again.
+        Dim shownId = _id
+        FriendsListBox1.ItemsSource = (Await ApiClient.CurrentClient.Friends.GetLists())?.items
+        FriendsListBox1.SelectedItem = FriendsListBox1.Items.OfType(Of FriendListItem).FirstOrDefault(Function(item) item.id = shownId)
+        _id = -1
+        UpdateViewListBox()
+    End Sub
+
 End Class
