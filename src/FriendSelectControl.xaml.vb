@@ -135,6 +135,8 @@ Partial Public Class FriendSelectControl
 
     Private Sub FriendsViewListBox1_OnClick(sender As Object, e As RoutedEventArgs)
         Dim clickedCheckBox = TryCast(e.OriginalSource, CheckBox)
+        ' Other buttons click here too (the scroll bar's arrows and track); only check boxes count.
+        If clickedCheckBox Is Nothing Then Return
         ' An IsChecked of Nothing counts as unticked.
         If clickedCheckBox.IsChecked Then
             FriendsViewListBox1_OnChecked(e)
