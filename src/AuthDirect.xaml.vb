@@ -26,11 +26,12 @@ Public NotInheritable Class AuthDirect
         End If
     End Sub
 
-    Private Sub OnMessage(url As String)
+    Private Async Sub OnMessage(url As String)
         Dim success As Integer = url.GetIntParameter("success")
         Dim [error] As Integer = url.GetIntParameter("fail")
         If success = 1 Then
-            LoginButton_OnClick(LoginButton, Nothing)
+            ' The address carries #success=1&access_token=…&user_id=…, as the token reply does.
+            Await SignIn(url.GetParameter("access_token"), url.GetParameter("user_id"))
         ElseIf [error] = 1 Then
             ShowError("Подтверждение входа не пройдено.")
         End If
@@ -44,6 +45,14 @@ Public NotInheritable Class AuthDirect
         ErrorTextBlock.Text = message
         ErrorTextBlock.Visibility = Visibility.Visible
     End Sub
+
+    ''' <summary>What a sign-in does once VK has given the token: the messages page of that user.</summary>
+    Private Async Function SignIn(accessToken As String, userId As String) As Task
+        My.Settings.AccessToken = accessToken
+        My.Settings.redirect_uri = ""
+        Await OtherApi.LoadMyUser(userId)
+        OtherApi.MyWindow1.ContentSource = New Uri("Pages/PageMessage.xaml", UriKind.RelativeOrAbsolute)
+    End Function
 
     Private Async Sub LoginButton_OnClick(sender As Object, e As RoutedEventArgs)
         ErrorTextBlock.Visibility = Visibility.Collapsed
@@ -73,10 +82,7 @@ Public NotInheritable Class AuthDirect
             responseText = Await _webClient.DownloadStringTaskAsync(url)
             ' The reply is {"access_token":…,"expires_in":…,"user_id":…}.
             Dim reply As JObject = JObject.Parse(responseText)
-            My.Settings.AccessToken = reply("access_token").ToString()
-            My.Settings.redirect_uri = ""
-            Await OtherApi.LoadMyUser(reply("user_id").ToString())
-            OtherApi.MyWindow1.ContentSource = New Uri("Pages/PageMessage.xaml", UriKind.RelativeOrAbsolute)
+            Await SignIn(reply("access_token").ToString(), reply("user_id").ToString())
         Catch exception As WebException
             Dim responseException As WebException = exception
 
