@@ -30,7 +30,7 @@ Public Class NavigationManager
                     FlyoutsHistory.RemoveAt(FlyoutsHistory.Count - 1)
                     Dim flyoutsOption = FlyoutsHistory.LastOrDefault
                     If flyoutsOption IsNot Nothing Then _
-                        OtherApi.MyWindow1.ShowFlyout(flyoutsOption.Pos, flyoutsOption.Uri, flyoutsOption.TitleFlyout, flyoutsOption.Stretch, flyoutsOption.CustomWidth, False)
+                        OtherApi.MyWindow1.ShowFlyout(flyoutsOption.Pos, flyoutsOption.Uri, flyoutsOption.TitleFlyout, flyoutsOption.Stretch, flyoutsOption.CustomWidth, flyoutsOption.IsReload)
                 End If
             Else
                 FlyoutsHistory.Clear()
@@ -47,7 +47,7 @@ Public Class NavigationManager
             FlyoutsHistory.RemoveAt(FlyoutsHistory.Count - 1)
             Dim flyoutsOption = FlyoutsHistory.LastOrDefault
             If flyoutsOption IsNot Nothing Then _
-                        OtherApi.MyWindow1.ShowFlyout(flyoutsOption.Pos, flyoutsOption.Uri, flyoutsOption.TitleFlyout, flyoutsOption.Stretch, flyoutsOption.CustomWidth, False) _
+                        OtherApi.MyWindow1.ShowFlyout(flyoutsOption.Pos, flyoutsOption.Uri, flyoutsOption.TitleFlyout, flyoutsOption.Stretch, flyoutsOption.CustomWidth, flyoutsOption.IsReload) _
             Else OtherApi.MyWindow1.Flyout1.IsOpen = False
         Else
             OtherApi.MyWindow1.Flyout1.IsOpen = False
