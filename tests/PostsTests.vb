@@ -147,11 +147,14 @@ Public Class PostsTests
     Public Sub EachThumbnailIsItsOwnAttachmentsPicture()
         Dim photo As New attachment With {.type = AttachmentsTypes.photo,
             .photo = New photo With {.sizes = {New vk_image_with_type With {.type = "m", .url = "m.jpg"}}}}
-        Dim sticker As New attachment With {.type = AttachmentsTypes.sticker, .sticker = New sticker}
+        Dim sticker As New attachment With {.type = AttachmentsTypes.sticker,
+            .sticker = New sticker With {.images = {New vk_image With {.width = 64, .url = "64.png"}, New vk_image With {.width = 128, .url = "128.png"}}}}
+        Dim gift As New attachment With {.type = AttachmentsTypes.gift, .gift = New gift With {.thumb_96 = "96.jpg", .thumb_256 = "256.jpg"}}
 
-        Dim message As New message With {.attachments = New List(Of attachment) From {photo, sticker}}
+        Dim message As New message With {.attachments = New List(Of attachment) From {photo, sticker, gift}}
 
         Assert.Equal("m.jpg", photo.optimized_preview)
-        Assert.Equal("", sticker.optimized_preview)
+        Assert.Equal("128.png", sticker.optimized_preview)
+        Assert.Equal("256.jpg", gift.optimized_preview)
     End Sub
 End Class

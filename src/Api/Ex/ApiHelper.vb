@@ -86,6 +86,10 @@ Namespace Api.Ex
                     optimized_preview = If(attachment.Width <= 100,
                                            If(attachment.doc.photo_100.IsNullOrEmpty(), "", attachment.doc.photo_100),
                                            If(attachment.doc.photo_130.IsNullOrEmpty(), "", attachment.doc.photo_130))
+                ElseIf attachment.type = AttachmentsTypes.sticker Then
+                    optimized_preview = attachment.sticker.photo_128
+                ElseIf attachment.type = AttachmentsTypes.gift Then
+                    optimized_preview = attachment.gift.thumb_256
                 End If
 
                 attachment.optimized_preview = optimized_preview
