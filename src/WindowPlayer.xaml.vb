@@ -1,4 +1,5 @@
 Imports MicroVK.Api.Ex.ApiClients
+Imports MicroVK.ApiTypes
 
 ''' <summary>
 ''' The audio player window (My.Windows.WindowPlayer): the current track of OtherApi.BassPlayer1
@@ -14,14 +15,23 @@ Public Class WindowPlayer
     Public Shared Async Function PlayRandom() As Task
         Dim tracks = (Await ApiClient.CurrentClient.Audio.Get())?.items
         If tracks Is Nothing OrElse tracks.Count = 0 Then Return
+        Play(tracks, True)
+    End Function
+
+    ''' <summary>
+    ''' Plays tracks in the player window, from a random one if shuffle, otherwise from the first;
+    ''' the player playing so far stops.
+    ''' </summary>
+    Public Shared Sub Play(tracks As IList(Of audio), shuffle As Boolean)
+        OtherApi.BassPlayer1?.Stop()
         Dim player As New BassPlayer(tracks, Sample_BASS.BassEngine.Init(Application.Current))
-        player.NextTrack(True, True)
+        If shuffle Then player.NextTrack(True, True) Else player.Open(0, True)
         OtherApi.BassPlayer1 = player
         Dim window = My.Windows.WindowPlayer
         window.DataContext = player
         window.WaveformTimeline1.RegisterSoundPlayer(player.Engine)
         window.Show()
-    End Function
+    End Sub
 
     Private Sub PreviousButton_OnClick(sender As Object, e As RoutedEventArgs)
         OtherApi.BassPlayer1?.PreviousTrack(False, True)
