@@ -143,7 +143,7 @@ Public Class NotificationsManager
                 Select Case notification.type
                     Case NotificationType.MessageDelete
                         NotificationControl = New ControlNotificationMessageDeleteFlags
-                    Case NotificationType.MessageAdd, NotificationType.MessageAddOut
+                    Case NotificationType.MessageAdd, NotificationType.MessageAddChat
                         PlaySound()
 
                         ' A taskbar progress bar and the unread counter signal the message only

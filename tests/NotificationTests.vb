@@ -64,7 +64,7 @@ Public Class NotificationTypeTests
         For Each t As Integer In [Enum].GetValues(GetType(MicroVK.MicroVKTypes.NotificationType))
             Assert.True(CBool(Global.MicroVK.My.MySettings.Default.PropertyValues("Notification" & t).PropertyValue), "Notification" & t)
             Assert.NotNull(Global.MicroVK.My.MySettings.Default.PropertyValues("NColor" & t))
-            ' Type 40, one's own new message, has no label of its own.
+            ' Type 40, a new message in a group chat, has no label of its own.
             If t <> 40 Then Assert.NotEqual(Global.MicroVK.My.Resources.unknown, label.Convert(t, GetType(String), Nothing, Nothing))
         Next
         Assert.Equal(Global.MicroVK.My.Resources.NotifycationConvert3, label.Convert(3, GetType(String), Nothing, Nothing))

@@ -47,7 +47,7 @@ Public Class StorageTests
     <Fact>
     Public Async Function NoticeSettingsKeepTheirTypesThroughTheDatabase() As Task
         Await TestDb.Open()
-        ' 40 (own message) and 41 (message sent) stay apart, as NotificationsManager looks them up.
+        ' 40 (chat message) and 41 (message sent) stay apart, as NotificationsManager looks them up.
         Await MicroVKDB.Client.InsertAsync(New NoticeSettings With {
             .Id = "c12", .Favorite = True, .ActiveNotifications = {4, 41}, .Ignore = True, .NotActiveNotifications = {40, 8}})
 

@@ -102,6 +102,26 @@ Public Class Messages
     End Function
 
     ''' <summary>
+    ''' The conversations of the peers (ids joined by commas) as entries of the dialog list, with
+    ''' no last message yet; their people go into the cache.
+    ''' </summary>
+    Public Async Function GetConversationsById(peer_ids As String) As Task(Of List(Of conversation_with_message))
+        Dim result = Await MicroVkApi.GetResponse(Of ExVKList(Of conversation))("messages.getConversationsById",
+            {{"peer_ids", peer_ids}, {"extended", "1"}, {"fields", "photo_50,sex,online,verified"}}, False, 0)
+        If result?.items Is Nothing Then Return Nothing
+        UserManager.AddRange(result.profiles)
+        UserManager.AddRange(result.groups)
+        Return result.items.Select(Function(c) New conversation_with_message With {
+            .conversation = c, .user = If(c.peer.type = peer_type.chat, Nothing, UserManager.GetUser(c.peer_id))}).ToList()
+    End Function
+
+    ''' <summary>Clears the unread badge of the peer's conversation in the dialog list.</summary>
+    Public Sub ResetUnread(peer_id As Integer)
+        Dim conversation As conversation_with_message = Nothing
+        If ConversationWithMessages.TryGetValue(peer_id, conversation) Then conversation.conversation.unread_count = 0
+    End Sub
+
+    ''' <summary>
     ''' A page of a dialog's history, newest first, with its people put into the cache and the
     ''' read state of each message worked out.
     ''' </summary>
@@ -110,6 +130,14 @@ Public Class Messages
         Dim result = Await MicroVkApi.GetResponse(Of vk_list)("messages.getHistory",
             {{"peer_id", peer_id.ToString}, {"offset", offset.ToEmptyStringIfZero()}, {"count", count.ToEmptyStringIfZero()},
              {"start_message_id", start_message_id}, {"extended", "1"}, {"fields", "photo_50,sex,online"}}, False, 0)
+        Await ApiHelper.ProcessingMessages(result, Client)
+        Return result
+    End Function
+
+    ''' <summary>The messages (ids joined by commas) whole, with their people put into the cache.</summary>
+    Public Async Function GetById(message_ids As String) As Task(Of vk_list)
+        Dim result = Await MicroVkApi.GetResponse(Of vk_list)("messages.getById",
+            {{"message_ids", message_ids}, {"extended", "1"}, {"fields", "photo_50,sex,online"}}, False, 0)
         Await ApiHelper.ProcessingMessages(result, Client)
         Return result
     End Function

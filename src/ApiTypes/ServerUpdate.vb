@@ -49,28 +49,35 @@ Public Class ServerUpdate
                 ' line break.
                 text = System.Net.WebUtility.HtmlDecode(_raw(5).ToString()).Replace("<br>", vbNewLine)
 
+                ' Element 6 is the extra object (title, from, source_act …). The action comes by the
+                ' API's name, e.g. chat_title_update, which names a member with or without its
+                ' "chat_"; an unknown name leaves source_act at 0.
                 If _raw.Count > 6 Then
+                    Dim act = _raw(6)("source_act")?.ToString()
+                    If Not [Enum].TryParse(act, source_act) Then [Enum].TryParse(act?.Replace("chat_", ""), source_act)
+                End If
+
+                ' Element 7, sent when mode has 2, is the attachments object.
+                If _raw.Count > 7 Then
                     attachments = New List(Of Api.Types.LPAttachment)()
-                    fwd = _raw(6)("fwd")
+                    fwd = _raw(7)("fwd")
 
                     ' Attachments come as paired keys. For example, attach1_type gives the type
                     ' and attach1 gives the value.
-                    For Each i As JProperty In _raw(6).Children()
+                    For Each i As JProperty In _raw(7).Children()
                         Dim attachId As String = i.Name
                         If attachId Like "attach*_type" Then
                             Dim name = attachId.Replace("attach", "").Replace("_type", "")
-                            attachments.Add(New Api.Types.LPAttachment(i.Value.ToString(), _raw(6)("attach" + name).ToString()))
+                            attachments.Add(New Api.Types.LPAttachment(i.Value.ToString(), _raw(7)("attach" + name).ToString()))
                         ElseIf attachId.StartsWith("fwd_count", StringComparison.Ordinal) Then
-                            fwd_count = _raw(6)("fwd_count").ToInt
-                        ElseIf attachId = "source_act" Then
-                            ' An unknown name leaves source_act at 0.
-                            [Enum].TryParse(_raw(6)("source_act").ToString(), source_act)
+                            fwd_count = _raw(7)("fwd_count").ToInt
                         End If
                     Next
                 End If
 
-                If _raw.Count > 7 Then
-                    random_id = _raw(7)
+                ' Element 8, random_id, is sent only when mode has 128.
+                If _raw.Count > 8 Then
+                    random_id = _raw(8)
                 End If
                 ' Only incoming messages are reported to metrics. Edits share this branch, so they
                 ' are reported too.

@@ -1,13 +1,13 @@
 Namespace MicroVKTypes
     ''' <summary>
     ''' The kinds of pop-up notification. The values are the long-poll event codes they come from,
-    ''' with 40 for one's own new message and 41 for a message sent; the settings name them by
-    ''' these numbers (Notification3, NColor40 …).
+    ''' with 40 for a new message in a group chat and 41 for a message sent; the settings name
+    ''' them by these numbers (Notification3, NColor40 …).
     ''' </summary>
     Public Enum NotificationType
         MessageDelete = 3
         MessageAdd = 4
-        MessageAddOut = 40
+        MessageAddChat = 40
         MessageSendSuccessfully = 41
         FriendOnline = 8
         FriendOffline = 9

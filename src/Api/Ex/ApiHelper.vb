@@ -246,8 +246,10 @@ Namespace Api.Ex
 
             Dim _dialog As MessagesManager.MicroVKDialog = client.Managers.MessagesManager.GetDialogForPeerId(peerId)
             If (_dialog IsNot Nothing) AndAlso (_dialog.items IsNot Nothing) Then
-                ' The local counter is zeroed even when no request is sent below.
+                ' The local counters, the tab's and the dialog list's, are zeroed even when no
+                ' request is sent below.
                 _dialog.unread = 0
+                client.Messages.ResetUnread(peerId)
 
                 Dim tempUnread As Integer = 0
                 ' Walks back from the last item and stops at the first read or outgoing message.

@@ -48,16 +48,22 @@ Namespace Api.Ex
                 Else
                     server.ts = updates.ts
                     If updates.failed = 0 Then
-                        Dim notifications = Apply(updates)
-                        If notifications.Any() Then NotificationsManager.ShowNotify(notifications)
+                        ' A batch that cannot be read is reported and passed over; reading goes on.
+                        Try
+                            Dim notifications = Await ApplyAsync(updates)
+                            If notifications.Any() Then NotificationsManager.ShowNotify(notifications)
+                        Catch ex As Exception
+                            MetricaManager.ReportError(ex.Message, ex)
+                        End Try
                     End If
                 End If
             End While
         End Function
 
         ''' <summary>
-        ''' One wait on the server, reached with the scheme the API is reached with. Nothing when the
-        ''' server cannot be reached.
+        ''' One wait on the server, reached with the scheme the API is reached with; mode 2 asks for
+        ''' the attachments and 64 for the platform of a friend online. Nothing when the server
+        ''' cannot be reached.
         ''' </summary>
         Friend Async Function ReadAsync(server As LongPollServer) As Task(Of LongPoolServerUpdates)
             Dim text As String
@@ -65,7 +71,7 @@ Namespace Api.Ex
                 text = Await ApiTests.LoadLongPollUpdatesAsync()
             Else
                 Dim scheme = New Uri(MicroVkApi.DomainApi).Scheme
-                Dim url = $"{scheme}://{server.server}?act=a_check&key={server.key}&ts={server.ts}&wait=25&mode=2&version={MicroVKConst.LpVersion}"
+                Dim url = $"{scheme}://{server.server}?act=a_check&key={server.key}&ts={server.ts}&wait=25&mode=66&version={MicroVKConst.LpVersion}"
                 Try
                     Using web As New MyWebClient(35)
                         web.Encoding = System.Text.Encoding.UTF8
@@ -82,17 +88,17 @@ Namespace Api.Ex
         ''' <summary>
         ''' Applies a batch of updates; gives the pop-ups they make, in order.
         ''' </summary>
-        Friend Function Apply(updates As LongPoolServerUpdates) As List(Of NotificationModel)
+        Friend Async Function ApplyAsync(updates As LongPoolServerUpdates) As Task(Of List(Of NotificationModel))
             updates.UpdateInfo(Client)
             Dim notifications As New List(Of NotificationModel)
             For Each e In updates.infos
-                Dim notification = ApplyEvent(e)
+                Dim notification = Await ApplyEventAsync(e)
                 If notification IsNot Nothing Then notifications.Add(notification)
             Next
             Return notifications
         End Function
 
-        Private Function ApplyEvent(e As LongPoolEvent) As NotificationModel
+        Private Async Function ApplyEventAsync(e As LongPoolEvent) As Task(Of NotificationModel)
             Dim messages = Managers.MessagesManager
             Dim peerId = ApiHelper.GetPeerId(e.user_id, e.chat_id)
             Dim dialog = messages.GetDialogForPeerId(peerId)
@@ -100,6 +106,12 @@ Namespace Api.Ex
                 Case Enums.LongPollEvent.NewMessage, Enums.LongPollEvent.EditMessage
                     Dim isOut = e.flags.HasFlag(Api.Messages.MessageFlags.Outbox)
                     Dim message = dialog?.items?.FirstOrDefault(Function(m) m.id = e.message_id)
+                    ' The event only names attachments, forwards and a chat action: a new message
+                    ' with them is taken whole from messages.getById before it is shown.
+                    If message Is Nothing AndAlso e.type = Enums.LongPollEvent.NewMessage AndAlso
+                        (e.attachments?.Any() OrElse e.fwd IsNot Nothing OrElse e.source_act <> Enums.ChatActions.none) Then
+                        message = (Await Client.Messages.GetById(e.message_id.ToString()))?.items?.FirstOrDefault()
+                    End If
                     If message Is Nothing Then message = New message
                     message.ApplyServerUpdate(e)
                     message.chat_id = e.chat_id
@@ -109,9 +121,11 @@ Namespace Api.Ex
                         dialog.items.Add(message)
                         If Not isOut Then dialog.unread += 1
                     End If
-                    UpdateConversation(peerId, message, isOut)
+                    Await UpdateConversationAsync(peerId, message, isOut)
+                    ' One's own messages make no pop-up; a group chat's message is type 40, a private one 4.
+                    If isOut Then Return Nothing
                     Return New NotificationModel With {
-                        .type = If(isOut, MicroVKTypes.NotificationType.MessageAddOut, MicroVKTypes.NotificationType.MessageAdd),
+                        .type = If(e.chat_id > 0, MicroVKTypes.NotificationType.MessageAddChat, MicroVKTypes.NotificationType.MessageAdd),
                         .user_id = message.from_id, .chat_id = e.chat_id, .text = message.text, .Message = message,
                         .tag = ApiHelper.GetFragment(e.user_id, e.chat_id)}
                 Case Enums.LongPollEvent.ResetMessageFlags
@@ -132,9 +146,12 @@ Namespace Api.Ex
                         Next
                     End If
                     If Not isOut AndAlso dialog IsNot Nothing Then dialog.unread = 0
+                    If Not isOut Then Client.Messages.ResetUnread(peerId)
                     Return Nothing
                 Case Enums.LongPollEvent.FriendOnline, Enums.LongPollEvent.FriendOffline
-                    ' The online state itself was set while the event was parsed.
+                    ' The online state itself was set while the event was parsed; an open dialog with
+                    ' the friend asks for its new last activity.
+                    If dialog IsNot Nothing Then Await dialog.UpdateLastActivityAsync()
                     Return New NotificationModel With {
                         .type = e.type, .user_id = e.user_id,
                         .text = "(" & Client.Messages.DeviceNames.GetSafeValue(e.platform_id) & ")"}
@@ -148,15 +165,21 @@ Namespace Api.Ex
 
         ''' <summary>
         ''' Puts the message at the top of the dialog list as its conversation's last message and
-        ''' counts it unread when it came in.
+        ''' counts it unread when it came in. A conversation not loaded yet is taken from
+        ''' messages.getConversationsById, whose count already has the message.
         ''' </summary>
-        Private Sub UpdateConversation(peerId As Integer, message As message, isOut As Boolean)
+        Private Async Function UpdateConversationAsync(peerId As Integer, message As message, isOut As Boolean) As Task
             Dim conversation As conversation_with_message = Nothing
-            If Not Client.Messages.ConversationWithMessages.TryGetValue(peerId, conversation) Then Return
+            If Not Client.Messages.ConversationWithMessages.TryGetValue(peerId, conversation) Then
+                conversation = (Await Client.Messages.GetConversationsById(peerId.ToString()))?.FirstOrDefault()
+                If conversation Is Nothing Then Return
+                Client.Messages.ConversationWithMessages(peerId) = conversation
+            ElseIf Not isOut Then
+                conversation.conversation.unread_count += 1
+            End If
             conversation.last_message = message
-            If Not isOut Then conversation.conversation.unread_count += 1
             Client.Messages.ConversationWithMessagesList.Remove(conversation)
             Client.Messages.ConversationWithMessagesList.Insert(0, conversation)
-        End Sub
+        End Function
     End Class
 End Namespace
