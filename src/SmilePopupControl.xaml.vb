@@ -18,15 +18,25 @@ Public NotInheritable Class SmilePopupControl
         'Иконки в панели
         Dim myProduct As New ApiTypes.Product With {.type = "RecentSmiles"}
         OtherLib.SettingSystem.RecentSmilesProducts = myProduct
-        SmileTabControl.Items.Add(OtherLib.SettingSystem.RecentSmilesProducts)
-        SmileTabControl.Items.Add(New ApiTypes.Product With {.type = "MicroVKSmiles"})
+        AddProduct(OtherLib.SettingSystem.RecentSmilesProducts)
+        AddProduct(New ApiTypes.Product With {.type = "MicroVKSmiles"})
         If OtherLib.SettingSystem.RecentSmiles?.Count = 0 Then SmileTabControl.SelectedIndex = 1
         ' Store packs come after the two fixed tabs; a Nothing result leaves just those two.
         Dim productList = Await Api.Ex.ApiClients.ApiClient.CurrentClient.Store.GetProducts()
         If productList IsNot Nothing Then
             For Each newItem In productList?.items
-                SmileTabControl.Items.Add(newItem)
+                AddProduct(newItem)
             Next
         End If
+    End Sub
+
+    ''' <summary>
+    ''' A tab for the product with a smile list of its own: a TabControl shows every tab's data
+    ''' through one content, so its template would give all tabs one list.
+    ''' </summary>
+    Private Sub AddProduct(product As ApiTypes.Product)
+        SmileTabControl.Items.Add(New TabItem With {
+            .Header = product, .HeaderTemplate = CType(FindResource("ProductTitleTemplate"), DataTemplate),
+            .Content = New ContentControl With {.Content = product, .ContentTemplate = CType(FindResource("SmileListTemplate"), DataTemplate)}})
     End Sub
 End Class
