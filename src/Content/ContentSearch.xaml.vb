@@ -48,7 +48,10 @@ Public Class ContentSearch
         If conversation IsNot Nothing Then Forward(conversation.conversation.peer_id)
     End Sub
 
+    ''' <summary>Opens the picked dialog; the pick is cleared so that the same one can be picked again.</summary>
     Private Sub Forward(peerId As Integer)
+        HintsListBox.SelectedItem = Nothing
+        DialogsListBox.SelectedItem = Nothing
         ApiClient.CurrentManagers.MessagesManager.OpenDialog(ApiHelper.PeerIdToUserId(peerId), ApiHelper.PeerIdToChatId(peerId), "", _forwardMessages)
         OtherApi.MyWindow1.Flyout1.IsOpen = False
     End Sub
