@@ -16,12 +16,7 @@ Class OpenDialogFromNotyfyCommand
         Dim notifycation = TryCast(parameter, NotificationModel)
         If notifycation Is Nothing Then Return
         Api.Ex.ApiClients.ApiClient.CurrentManagers.MessagesManager.OpenDialog(notifycation.user_id, notifycation.chat_id, "", "", 0)
-        ' Restore from minimized first, because Show and Activate alone leave the window's
-        ' minimized state as it is.
-        If MyWindow1.WindowState = WindowState.Minimized Then MyWindow1.WindowState = WindowState.Normal
-        MyWindow1.Show()
-        MyWindow1.Visibility = Visibility.Visible
-        MyWindow1.Activate()
+        Call New ShowWindowCommand().Execute(Nothing)
     End Sub
     Public Function CanExecute(parameter As Object) As Boolean Implements ICommand.CanExecute
         Return True

@@ -18,10 +18,7 @@ Class ShowAudioRecomendationsCommand
         ' The fragment holds owner_id and id joined by an underscore: owner 5 and id 7 give
         ' "#target_audio=5_7".
         MyWindow1.ContentSource = New System.Uri("/Pages/PageAudio.xaml#target_audio=" & au.owner_id & "_" & au.id, UriKind.RelativeOrAbsolute)
-        If MyWindow1.WindowState = WindowState.Minimized Then MyWindow1.WindowState = WindowState.Normal
-        MyWindow1.Show()
-        MyWindow1.Visibility = Visibility.Visible
-        MyWindow1.Activate()
+        Call New ShowWindowCommand().Execute(Nothing)
     End Sub
     Public Function CanExecute(parameter As Object) As Boolean Implements ICommand.CanExecute
         Return True

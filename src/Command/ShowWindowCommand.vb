@@ -10,6 +10,8 @@ Public Class ShowWindowCommand
     Public Event CanExecuteChanged(sender As Object, e As EventArgs) Implements ICommand.CanExecuteChanged
 
     Public Sub Execute(parameter As Object) Implements ICommand.Execute
+        ' Restore from minimized first, because Show and Activate alone leave the window's
+        ' minimized state as it is.
         If MyWindow1.WindowState = WindowState.Minimized Then MyWindow1.WindowState = WindowState.Normal
         MyWindow1.Show()
         MyWindow1.Visibility = Visibility.Visible
