@@ -256,8 +256,8 @@ Public Class ApiHelper
             End If
         Next
 
-        ' Authors of wall replies are fetched only when at least one forwarded message exists.
-        If MessagesDescendants?.Any Then
+        ' Authors are fetched for forwarded messages and for wall replies among the attachments.
+        If MessagesDescendants.Any OrElse AttachmentsDescendants.Any Then
             'Получаем все вложения пересланных сообщений
             MessagesDescendants.ForEach(Sub(message)
                                             If message IsNot Nothing Then
@@ -269,9 +269,9 @@ Public Class ApiHelper
             MessagesDescendants = MessagesDescendants.Where(
                 Function(message)
                     If message.user_id > 0 Then
-                        Return If(UserManager.Contains(message.user_id), False, Not result.profiles?.Any(Function(user) user.id = message.user_id))
+                        Return If(UserManager.Contains(message.user_id), False, Not If(result.profiles?.Any(Function(user) user.id = message.user_id), False))
                     Else
-                        Return If(UserManager.Contains(message.user_id), False, Not result.groups?.Any(Function(group) group.id = Math.Abs(message.user_id)))
+                        Return If(UserManager.Contains(message.user_id), False, Not If(result.groups?.Any(Function(group) group.id = Math.Abs(message.user_id)), False))
                     End If
                 End Function).ToList
 
@@ -284,9 +284,9 @@ Public Class ApiHelper
                 Function(attachment)
                     If attachment.wall_reply IsNot Nothing Then
                         If attachment.wall_reply.from_id > 0 Then
-                            Return If(UserManager.Contains(attachment.wall_reply.from_id), False, Not result.profiles?.Any(Function(user) user.id = attachment.wall_reply.from_id))
+                            Return If(UserManager.Contains(attachment.wall_reply.from_id), False, Not If(result.profiles?.Any(Function(user) user.id = attachment.wall_reply.from_id), False))
                         Else
-                            Return If(UserManager.Contains(attachment.wall_reply.from_id), False, Not result.groups?.Any(Function(group) group.id = Math.Abs(attachment.wall_reply.from_id)))
+                            Return If(UserManager.Contains(attachment.wall_reply.from_id), False, Not If(result.groups?.Any(Function(group) group.id = Math.Abs(attachment.wall_reply.from_id)), False))
                         End If
                     Else
                         Return False
@@ -294,8 +294,7 @@ Public Class ApiHelper
                 End Function).Select(Function(attachment) attachment.wall_reply).ToList
 
             If CommentsToProcessing.Any Then
-                ' With no forwarded authors needed, the list starts with a comma, e.g. ",123".
-                userIdNeeded += ","
+                If userIdNeeded.Any Then userIdNeeded += ","
                 userIdNeeded += String.Join(",", CommentsToProcessing.Select(Function(comment) comment.from_id))
                 CommentsToProcessing.ForEach(Sub(comment) comment.isCompact = True)
             End If

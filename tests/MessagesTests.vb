@@ -55,6 +55,35 @@ Public Class MessagesTests
     End Function
 
     <Fact>
+    Public Async Function AWallReplyWithNoForwardsGetsItsAuthor() As Task
+        Using server As New VkServer
+            server.Answer("messages.getHistory", "{""response"":{""count"":1,""items"":[" &
+                "{""id"":12,""from_id"":401,""peer_id"":401,""attachments"":[{""type"":""wall_reply"",""wall_reply"":{""id"":3,""from_id"":778,""text"":""ответ""}}]}]," &
+                """profiles"":[{""id"":401,""first_name"":""Ира"",""last_name"":""Ко""}]}}")
+            server.Answer("users.get", "{""response"":[{""id"":778,""first_name"":""Ева"",""last_name"":""Ум""}]}")
+
+            Dim reply = (Await ApiClient.CurrentClient.Messages.GetHistory(401)).items(0).attachments(0).wall_reply
+
+            Assert.Equal("778", server.Form("users.get")("user_ids"))
+            Assert.Equal("Ева Ум", reply.from_name)
+            Assert.True(reply.isCompact)
+        End Using
+    End Function
+
+    <Fact>
+    Public Async Function AForwardInAResponseWithNoProfilesListGetsItsAuthor() As Task
+        Using server As New VkServer
+            server.Answer("messages.getHistory", "{""response"":{""count"":1,""items"":[" &
+                "{""id"":13,""from_id"":402,""peer_id"":402,""fwd_messages"":[{""from_id"":779,""text"":""цитата""}]}]}}")
+            server.Answer("users.get", "{""response"":[{""id"":779,""first_name"":""Ян"",""last_name"":""Бо""}]}")
+
+            Await ApiClient.CurrentClient.Messages.GetHistory(402)
+
+            Assert.Equal("779", server.Form("users.get")("user_ids"))
+        End Using
+    End Function
+
+    <Fact>
     Public Async Function ConversationsFillTheDialogListOncePerPeer() As Task
         Using server As New VkServer
             server.Answer("messages.getConversations", "{""response"":{""count"":2,""items"":[" &

@@ -338,7 +338,7 @@ Namespace Api.Ex
                     ProcessingReadState(item, result.conversation)
                 Next
 
-                If replys_message?.Any Then
+                If replys_message.Any OrElse attachments.Any Then
                     replys_message.ForEach(Sub(message)
                                                If message Is Nothing Then Return
                                                message.attachments?.ForEach(Sub(attachment) AttachmentsDescendants(attachment, attachments))
@@ -349,8 +349,8 @@ Namespace Api.Ex
                     ' against groups by absolute id.
                     replys_message = replys_message.Where(
                         Function(message) If(message.from_id > 0,
-                                   Not UserManager.Contains(message.from_id) AndAlso Not result.profiles?.Any(Function(user) user.id = message.from_id),
-                                   Not UserManager.Contains(message.from_id) AndAlso Not result.groups?.Any(Function(group) group.id = Math.Abs(message.from_id)))).ToList
+                                   Not UserManager.Contains(message.from_id) AndAlso Not If(result.profiles?.Any(Function(user) user.id = message.from_id), False),
+                                   Not UserManager.Contains(message.from_id) AndAlso Not If(result.groups?.Any(Function(group) group.id = Math.Abs(message.from_id)), False))).ToList
 
                     Dim commentFromId As String = ""
                     Dim comments_to_town_square As List(Of comment)
@@ -365,12 +365,12 @@ Namespace Api.Ex
                             If attachment.wall_reply Is Nothing Then Return False
 
                             Return If(attachment.wall_reply.from_id > 0,
-                                                          Not UserManager.Contains(attachment.wall_reply.from_id) AndAlso Not result.profiles?.Any(Function(user) user.id = attachment.wall_reply.from_id),
-                                                          Not UserManager.Contains(attachment.wall_reply.from_id) AndAlso Not result.groups?.Any(Function(group) group.id = Math.Abs(attachment.wall_reply.from_id)))
+                                                          Not UserManager.Contains(attachment.wall_reply.from_id) AndAlso Not If(result.profiles?.Any(Function(user) user.id = attachment.wall_reply.from_id), False),
+                                                          Not UserManager.Contains(attachment.wall_reply.from_id) AndAlso Not If(result.groups?.Any(Function(group) group.id = Math.Abs(attachment.wall_reply.from_id)), False))
                         End Function) _
                         .Select(Function(attachment) attachment.wall_reply).ToList
                     If comments_to_town_square.Any Then
-                        commentFromId &= ","
+                        If commentFromId.Any() Then commentFromId &= ","
                         commentFromId &= String.Join(",", comments_to_town_square.Select(Function(comment) comment.from_id))
 
                         ' Wall replies whose authors had to be fetched are flagged isCompact.
