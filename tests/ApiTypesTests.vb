@@ -43,6 +43,15 @@ Public Class ApiTypesTests
     End Sub
 
     <Fact>
+    Public Async Function AnAfternoonPostShowsItsTimeOnTheTwentyFourHourClock() As Task
+        Dim seconds = New DateTimeOffset(New DateTime(2020, 3, 5, 15, 30, 0, DateTimeKind.Local)).ToUnixTimeSeconds()
+
+        Dim post = Await MyJsonConvert.DeserializeObjectAsync(Of wall_post)("{""id"":3,""date"":" & seconds & ",""text"":""пост""}")
+
+        Assert.EndsWith(" 15:30", post.date)
+    End Function
+
+    <Fact>
     Public Sub CommentsOfCommunitiesTakeTheCommunityName()
         Dim fromGroup As New comment With {.from_id = -20, .reply_to_user = -20}
         Dim fromUser As New comment With {.from_id = 10, .reply_to_user = 10}

@@ -39,9 +39,9 @@ Public Class wall_post
     Public Property [date] As String
         Get
             ' The stored text must be Unix seconds. The getter returns a formatted local time, so
-            ' reading and writing back does not round-trip. hh is a 12-hour clock with no AM/PM.
+            ' reading and writing back does not round-trip.
             Dim d = System.DateTimeOffset.FromUnixTimeSeconds(CInt(_date1)).DateTime.ToLocalTime
-            Return d.ToString("d MMM hh:mm")
+            Return d.ToString("d MMM HH:mm")
         End Get
         Set(value As String)
             _date1 = value

@@ -35,7 +35,7 @@ Public Class wall_post
     Public Property [date] As String
         Get
             Dim ldate = DateTimeOffset.FromUnixTimeSeconds(CInt(_date1)).DateTime.ToLocalTime()
-            Return ldate.ToString("d MMM hh:mm")
+            Return ldate.ToString("d MMM HH:mm")
         End Get
         Set(value As String)
             _date1 = value
