@@ -165,4 +165,17 @@ Public Class LongPollTests
             Assert.Equal("306", server.Form("messages.getLastActivity")("user_id"))
         End Using
     End Function
+
+    <Fact>
+    Public Async Function LastActivityIsAskedAgainAnHourAndTwoMinutesAfterTheLastCheck() As Task
+        Using server As New VkServer
+            server.Answer("messages.getLastActivity", "{""response"":{""online"":0,""time"":1500000000}}")
+            Dim dialog = OpenDialog(307, 0)
+            GetType(Managers.MessagesManager.MicroVKDialog).GetField("_lastActivityCheckTime", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(dialog, Now.AddMinutes(-62))
+
+            Await dialog.UpdateLastActivityAsync()
+
+            Assert.Equal("307", server.Form("messages.getLastActivity")("user_id"))
+        End Using
+    End Function
 End Class

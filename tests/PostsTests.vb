@@ -59,6 +59,17 @@ Public Class PostsTests
     End Function
 
     <Fact>
+    Public Async Function CommentsOfARequestWithNoResponseAreNothing() As Task
+        Using server As New VkServer
+            server.Answer("wall.getComments", "{}")
+            server.Answer("photos.getComments", "{}")
+
+            Assert.Null(Await ApiClient.CurrentClient.Wall.GetComments("-5", "7"))
+            Assert.Null(Await ApiClient.CurrentClient.Photos.GetComments("8", "9"))
+        End Using
+    End Function
+
+    <Fact>
     Public Async Function LikeToggleAddsThenTakesBackOnTheOwnerGiven() As Task
         Using server As New VkServer
             server.Answer("likes.add", "{""response"":{""likes"":3}}")
