@@ -30,9 +30,10 @@ Public Class DelayedTextBox
 
     Protected Overrides Sub OnTextChanged(e As TextChangedEventArgs)
         ' Stopping and restarting resets the countdown on every keystroke, so DelayedTextChanged
-        ' fires once, Delay ms after typing pauses.
-        _timer1.Stop()
-        _timer1.Start()
+        ' fires once, Delay ms after typing pauses. Text set before initialization, when there is
+        ' no timer yet, raises none.
+        _timer1?.Stop()
+        _timer1?.Start()
         MyBase.OnTextChanged(e)
     End Sub
 
