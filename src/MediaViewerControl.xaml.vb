@@ -42,15 +42,17 @@ Public NotInheritable Class MediaViewerControl
             UpdateMediaElement()
         Else
             ' Downloading to a ".tmp" name means File.Exists above only ever finds finished files.
-            _webClient.DownloadFileAsync(New Uri(srcUrl), _fileName + ".tmp")
+            ' The file name goes with the transfer, so its completion can tell whose it is.
+            _webClient.DownloadFileAsync(New Uri(srcUrl), _fileName + ".tmp", _fileName)
             PreviewImage.Visibility = Visibility.Visible
         End If
 
     End Sub
 
     Private Sub _webClient_DownloadFileCompleted(sender As Object, e As AsyncCompletedEventArgs)
-        ' A cancelled transfer was for another attachment or for a view that has gone.
-        If e.Cancelled Then Return
+        ' A cancelled transfer, or one that ended after the view moved to another file, was for
+        ' another attachment or for a view that has gone.
+        If e.Cancelled OrElse Not _fileName.Equals(e.UserState) Then Return
         If File.Exists(_fileName + ".tmp") Then
             ' File.Move fails if the target exists, so any old copy is removed first.
             File.Delete(_fileName)
