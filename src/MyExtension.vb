@@ -126,9 +126,9 @@ Module MyExtension
         End If
 
         ' The result is the container's top edge in the scrolling element's coordinates plus that
-        ' element's current VerticalOffset.
-        Return container.TransformToAncestor(CType(scrollInfo, Visual)).Transform(
-            New Point(container.RenderSize.Width / 2, 0)).Y + scrollInfo.VerticalOffset
+        ' element's current VerticalOffset, or, for a vertical stacking panel, the item's index
+        ' plus a half, as that panel scrolls by item.
+        Return elementOffset.Y
     End Function
 
 
