@@ -90,6 +90,13 @@ Public Class MessagesTests
     End Sub
 
     <Fact>
+    Public Sub TheTypingLineWithNoDialogYetShowsItsDotsWithoutAName()
+        Dim line As New Converter.HideTypingTextBlock
+        Assert.Equal(" " & Global.MicroVK.My.Resources.is_typing & "..",
+                     line.Convert({"..", Nothing, Nothing}, GetType(String), Nothing, Nothing))
+    End Sub
+
+    <Fact>
     Public Async Function ResendSendsTheKeptRequestAndDropsTheFailedCopy() As Task
         Using server As New VkServer
             server.Answer("messages.send", "{""response"":600}")

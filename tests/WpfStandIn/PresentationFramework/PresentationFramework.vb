@@ -38,6 +38,7 @@ Namespace System.Windows
     Public Delegate Sub ExitEventHandler()
     Public Class FrameworkElement
         Public Property DataContext As Object
+        Public Property Tag As Object
     End Class
     Public Class FrameworkElementFactory
     End Class
