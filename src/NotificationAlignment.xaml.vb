@@ -63,7 +63,7 @@ Public Class NotificationAlignment
         ' The bitmap is 200x200, so only the top-left 200x200 pixels of the display, starting at
         ' its Bounds origin, are kept.
         g.CopyFromScreen(screen.Bounds.X, screen.Bounds.Y, 0, 0, screen.Bounds.Size, CopyPixelOperation.SourceCopy) 'Собственно, сделальная на основе данного фрагмента рабочего стола всего лишь "фотография" экрана(ImageFile)
-        imageFile.Save("C:\Users\user\Pictures\Saved Pictures\test.png", ImageFormat.Png)
+        imageFile.Save(IO.Path.Combine(IO.Path.GetTempPath(), "MicroVK screen preview.png"), ImageFormat.Png)
         Return BitmapEx.BitmapToImageSource(imageFile)
     End Function
 End Class
