@@ -111,7 +111,7 @@ Public Class GrowlNotifications
                         nstSettings.ActiveNotifications = ActiveNotifications.ToArray
                     End If
                 End If
-                nstSettings.Favorite = False
+                nstSettings.Favorite = If(nstSettings.ActiveNotifications?.Length, 0) > 0
             Else
                 If nstSettings IsNot Nothing Then
                     If nstSettings.NotActiveNotifications IsNot Nothing Then
@@ -121,7 +121,7 @@ Public Class GrowlNotifications
                         nstSettings.NotActiveNotifications = notActiveNotifications.ToArray
                     End If
                 End If
-                nstSettings.Ignore = False
+                nstSettings.Ignore = If(nstSettings.NotActiveNotifications?.Length, 0) > 0
             End If
         End If
 
