@@ -72,6 +72,20 @@ Public Class NotificationHistoryTests
     End Function
 End Class
 
+''' <summary>The pop-ups on screen.</summary>
+Public Class PopUpListTests
+    <Fact>
+    Public Sub RemovingOneTypeLeavesThePopUpsOfAnother()
+        Dim message As New WPFGrowlNotification.GrowlNotification With {.Type = MicroVK.MicroVKTypes.NotificationType.MessageAdd}
+        NotificationsManager.VisibleNotifications.Add(message)
+
+        NotificationsManager.RemoveByType(MicroVK.MicroVKTypes.NotificationType.LoadFriendsCount)
+
+        Assert.Contains(message, NotificationsManager.VisibleNotifications)
+        NotificationsManager.VisibleNotifications.Remove(message)
+    End Sub
+End Class
+
 ''' <summary>The settings each pop-up type is read by, and its label.</summary>
 Public Class NotificationTypeTests
     <Fact>
