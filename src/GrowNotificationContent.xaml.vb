@@ -232,7 +232,7 @@ Partial Public Class GrowNotificationContent
                         notice.ActiveNotifications = tempList.ToArray()
                     End If
                 End If
-                notice.Favorite = False
+                notice.Favorite = If(notice.ActiveNotifications?.Length, 0) > 0
             Else
                 If notice IsNot Nothing Then
                     If notice.NotActiveNotifications IsNot Nothing Then
@@ -241,7 +241,7 @@ Partial Public Class GrowNotificationContent
                         notice.NotActiveNotifications = tempList.ToArray()
                     End If
                 End If
-                notice.Ignore = False
+                notice.Ignore = If(notice.NotActiveNotifications?.Length, 0) > 0
             End If
         End If
         Dim chat = ChatOf(notify)
