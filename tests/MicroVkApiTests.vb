@@ -45,6 +45,38 @@ Public Class MicroVkApiTests
     End Function
 
     <Fact>
+    Public Async Function AppsGetSendsEveryArgumentGiven() As Task
+        Using server As New VkServer
+            server.Answer("apps.get", "{""response"":{""count"":0,""items"":[]}}")
+
+            Await ApiClient.CurrentClient.Apps.Get("", {"51", "52"}, extended:=True, return_friends:=True, fields:={fields.photo_50})
+
+            Dim form = server.Form("apps.get")
+            Assert.Equal("51,52", form("app_ids"))
+            Assert.Equal("1", form("extended"))
+            Assert.Equal("1", form("return_friends"))
+            Assert.Equal("photo_50", form("fields"))
+        End Using
+    End Function
+
+    <Fact>
+    Public Async Function TypedSearchTextAndDocumentTitleArriveAsTyped() As Task
+        Using server As New VkServer
+            server.Answer("audio.search", "{""response"":{""count"":0,""items"":[]}}")
+            server.Answer("friends.search", "{""response"":{""count"":0,""items"":[]}}")
+            server.Answer("docs.save", "{""response"":[]}")
+
+            Await ApiClient.CurrentClient.Audio.Search("rock & roll+")
+            Await ApiClient.CurrentClient.Friends.Search("Ан & Ко")
+            Await ApiClient.CurrentClient.Docs.Save("f", "план = 100%", "a&b")
+
+            Assert.Equal("rock & roll+", server.Form("audio.search")("q"))
+            Assert.Equal("Ан & Ко", server.Form("friends.search")("q"))
+            Assert.Equal({"план = 100%", "a&b"}, {server.Form("docs.save")("title"), server.Form("docs.save")("tags")})
+        End Using
+    End Function
+
+    <Fact>
     Public Async Function SessionErrorOnAppsGetKeepsTheTokenAndGivesNothing() As Task
         Using server As New VkServer
             server.Answer("apps.get", "{""error"":{""error_code"":5,""error_msg"":""User authorization failed""}}")

@@ -26,6 +26,19 @@ Public Class NotificationFeedTests
             Assert.Null(items(2).parent_post)
         End Using
     End Function
+
+    <Fact>
+    Public Async Function GetSendsTheParametersGiven() As Task
+        Using server As New VkServer
+            server.Answer("notifications.get", "{""response"":{""items"":[]}}")
+
+            Await ApiClient.CurrentClient.Notifications.Get("filters=mentions&count=5")
+
+            Dim form = server.Form("notifications.get")
+            Assert.Equal("mentions", form("filters"))
+            Assert.Equal("5", form("count"))
+        End Using
+    End Function
 End Class
 
 ''' <summary>The history of pop-ups that the notification centre shows from the database.</summary>

@@ -94,6 +94,19 @@ Public Class PostsTests
     End Function
 
     <Fact>
+    Public Async Function AnAwaitedLikeToggleHasUpdatedTheLikes() As Task
+        Using server As New VkServer
+            server.Answer("likes.add", "{""response"":{""likes"":6}}")
+            Dim likes As New likes With {.count = 5}
+
+            Await ApiClient.CurrentClient.Likes.LikeToggle(likes, LikeTypes.post, 5, 8)
+
+            Assert.True(likes.user_likes)
+            Assert.Equal(6, likes.count)
+        End Using
+    End Function
+
+    <Fact>
     Public Async Function ALikeTheServerDidNotCountChangesNothing() As Task
         Using server As New VkServer
             server.Answer("likes.add", "{""response"":{""likes"":0}}")
@@ -128,6 +141,17 @@ Public Class PostsTests
             Dim withdrawal = server.Form("polls.deleteVote")
             Assert.False(withdrawal.ContainsKey("owner_id"))
             Assert.Equal("4", withdrawal("answer_id"))
+        End Using
+    End Function
+
+    <Fact>
+    Public Async Function ABoardPollVoteSaysItIsOnABoard() As Task
+        Using server As New VkServer
+            server.Answer("polls.addVote", "{""response"":1}")
+
+            Await ApiClient.CurrentClient.Polls.AddVote(-30, 13, 5, True)
+
+            Assert.Equal("1", server.Form("polls.addVote")("is_board"))
         End Using
     End Function
 

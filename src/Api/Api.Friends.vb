@@ -35,7 +35,7 @@ Namespace Api
         End Function
 
         Public Async Function Search(q As String) As Task(Of VKList(Of ApiTypes.user))
-            Return Await MicroVkApi.GetResponse(Of VKList(Of ApiTypes.user))("friends.search", {{"q", q}}, False, 0)
+            Return Await MicroVkApi.GetResponse(Of VKList(Of ApiTypes.user))("friends.search", {{"q", q.UrlEncode()}}, False, 0)
         End Function
     End Class
 End Namespace

@@ -29,7 +29,7 @@ Namespace Api
         End Function
 
         Public Async Function [Search](q As String, Optional offset As String = "") As Task(Of VKList(Of ApiTypes.audio))
-            Return Await MicroVkApi.GetResponse(Of VKList(Of ApiTypes.audio))("audio.search", {{"q", q}, {"auto_complete", "1"}, {"offset", offset}}, False, 0)
+            Return Await MicroVkApi.GetResponse(Of VKList(Of ApiTypes.audio))("audio.search", {{"q", q.UrlEncode()}, {"auto_complete", "1"}, {"offset", offset}}, False, 0)
         End Function
 
         Public Async Function Add(audioId As String, ownerId As String) As Task(Of JToken)

@@ -18,10 +18,10 @@ Partial Public Class Docs
     End Function
 
     ''' <summary>
-    ''' Only file is URL-encoded; title and tags are sent as given and default to empty.
+    ''' File, title and tags are URL-encoded; title and tags default to empty.
     ''' </summary>
     Public Async Function Save(file As String, Optional title As String = "", Optional tags As String = "") As Task(Of doc())
-        Return Await MicroVkApi.GetResponse(Of doc())("docs.save ", New String(,) {{"file", NetHelper.UrlEncode(file)}, {"title", title}, {"tags", tags}}, False, 0)
+        Return Await MicroVkApi.GetResponse(Of doc())("docs.save ", New String(,) {{"file", NetHelper.UrlEncode(file)}, {"title", NetHelper.UrlEncode(title)}, {"tags", NetHelper.UrlEncode(tags)}}, False, 0)
     End Function
 
 End Class

@@ -13,7 +13,7 @@ Public Class Likes
     ''' Sends likes.delete if the user already likes the item, otherwise likes.add, then updates
     ''' likes in place. Nothing is sent when likes is Nothing.
     ''' </summary>
-    Public Async Sub LikeToggle(likes As ApiTypes.likes, type As Enums.LikeTypes, owner_id As Integer, item_id As Integer)
+    Public Async Function LikeToggle(likes As ApiTypes.likes, type As Enums.LikeTypes, owner_id As Integer, item_id As Integer) As Task
         If likes IsNot Nothing Then
             If likes.user_likes Then
                 Dim ut = Await Delete(type, owner_id, item_id)
@@ -32,6 +32,6 @@ Public Class Likes
                 End If
             End If
         End If
-    End Sub
+    End Function
 End Class
 End Namespace

@@ -15,18 +15,20 @@ Partial Public Class Polls
         Return Await MicroVkApi.GetResponse(Of Integer)("polls.addVote", {
                                                     {"owner_id", owner_id.ToEmptyStringIfZero},
                                                     {"poll_id", poll_id.ToString},
-                                                    {"answer_id", answer_id.ToString}}, False, 0)
+                                                    {"answer_id", answer_id.ToString},
+                                                    {"is_board", is_board.ToVKInt}}, False, 0)
     End Function
     ''' <summary>
     ''' https://vk.com/dev/polls.deleteVote
     ''' </summary>
     Public Async Function DeleteVote(owner_id As Integer, poll_id As Integer, answer_id As Integer, Optional is_board As Boolean = False) As Task(Of Integer)
-        ' Sends the same three parameters as AddVote, so withdrawing a vote needs the same owner,
+        ' Sends the same parameters as AddVote, so withdrawing a vote needs the same owner,
         ' poll and answer ids.
         Return Await MicroVkApi.GetResponse(Of Integer)("polls.deleteVote", {
                                                     {"owner_id", owner_id.ToEmptyStringIfZero},
                                                     {"poll_id", poll_id.ToString},
-                                                    {"answer_id", answer_id.ToString}}, False, 0)
+                                                    {"answer_id", answer_id.ToString},
+                                                    {"is_board", is_board.ToVKInt}}, False, 0)
     End Function
     ''' <summary>
     ''' https://vk.com/dev/polls.getById
@@ -35,7 +37,8 @@ Partial Public Class Polls
         ' Takes no answer_id and reads the response as a poll.
         Return Await MicroVkApi.GetResponse(Of poll)("polls.getById", {
                                                     {"owner_id", owner_id.ToEmptyStringIfZero},
-                                                    {"poll_id", poll_id.ToString}}, False, 0)
+                                                    {"poll_id", poll_id.ToString},
+                                                    {"is_board", is_board.ToVKInt}}, False, 0)
     End Function
 End Class
 End Namespace
