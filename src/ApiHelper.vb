@@ -294,8 +294,9 @@ Public Class ApiHelper
                 End Function).Select(Function(attachment) attachment.wall_reply).ToList
 
             If CommentsToProcessing.Any Then
-                If userIdNeeded.Any Then userIdNeeded += ","
-                userIdNeeded += String.Join(",", CommentsToProcessing.Select(Function(comment) comment.from_id))
+                ' A community (negative id) is no user, so only user authors go to users.get.
+                If userIdNeeded.Any AndAlso CommentsToProcessing.Any(Function(comment) comment.from_id > 0) Then userIdNeeded += ","
+                userIdNeeded += String.Join(",", CommentsToProcessing.Where(Function(comment) comment.from_id > 0).Select(Function(comment) comment.from_id))
                 CommentsToProcessing.ForEach(Sub(comment) comment.isCompact = True)
             End If
 
@@ -305,9 +306,9 @@ Public Class ApiHelper
                 If gotUsers IsNot Nothing Then
                     UserManager.AddRange(gotUsers)
                     If CommentsToProcessing IsNot Nothing AndAlso CommentsToProcessing.Any Then
-                        ' Only the comments get names from the fetched users. Forwarded messages
-                        ' rely on UserManager holding them.
-                        ProcessingComments(CommentsToProcessing, gotUsers)
+                        ' Only the comments by users get names from the fetched users. Forwarded
+                        ' messages rely on UserManager holding them.
+                        ProcessingComments(CommentsToProcessing.Where(Function(comment) comment.from_id > 0), gotUsers)
                     End If
                 End If
             End If

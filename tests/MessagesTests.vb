@@ -71,6 +71,21 @@ Public Class MessagesTests
     End Function
 
     <Fact>
+    Public Async Function ACommunityWallReplyIsNotAskedOfUsersGet() As Task
+        Using server As New VkServer
+            server.Answer("messages.getHistory", "{""response"":{""count"":1,""items"":[" &
+                "{""id"":14,""from_id"":403,""peer_id"":403,""attachments"":[{""type"":""wall_reply"",""wall_reply"":{""id"":4,""from_id"":781,""text"":""да""}}," &
+                "{""type"":""wall_reply"",""wall_reply"":{""id"":5,""from_id"":-35,""text"":""нет""}}]}],""profiles"":[],""groups"":[]}}")
+            server.Answer("users.get", "{""response"":[{""id"":781,""first_name"":""Ян"",""last_name"":""Бо""}]}")
+
+            Dim attachments = (Await ApiClient.CurrentClient.Messages.GetHistory(403)).items(0).attachments
+
+            Assert.Equal("781", server.Form("users.get")("user_ids"))
+            Assert.Equal("Ян Бо", attachments(0).wall_reply.from_name)
+        End Using
+    End Function
+
+    <Fact>
     Public Async Function AForwardInAResponseWithNoProfilesListGetsItsAuthor() As Task
         Using server As New VkServer
             server.Answer("messages.getHistory", "{""response"":{""count"":1,""items"":[" &

@@ -370,8 +370,9 @@ Namespace Api.Ex
                         End Function) _
                         .Select(Function(attachment) attachment.wall_reply).ToList
                     If comments_to_town_square.Any Then
-                        If commentFromId.Any() Then commentFromId &= ","
-                        commentFromId &= String.Join(",", comments_to_town_square.Select(Function(comment) comment.from_id))
+                        ' A community (negative id) is no user, so only user authors go to users.get.
+                        If commentFromId.Any() AndAlso comments_to_town_square.Any(Function(comment) comment.from_id > 0) Then commentFromId &= ","
+                        commentFromId &= String.Join(",", comments_to_town_square.Where(Function(comment) comment.from_id > 0).Select(Function(comment) comment.from_id))
 
                         ' Wall replies whose authors had to be fetched are flagged isCompact.
                         comments_to_town_square.ForEach(Sub(comment) comment.isCompact = True)
@@ -386,9 +387,9 @@ Namespace Api.Ex
                             UserManager.AddRange(users)
 
                             If comments_to_town_square IsNot Nothing AndAlso comments_to_town_square.Any Then
-                                ' Only the wall-reply comments get names filled here. The
+                                ' Only the wall replies by users get names filled here. The
                                 ' forwarded messages' authors only go into the cache.
-                                ProcessingComments(comments_to_town_square, users)
+                                ProcessingComments(comments_to_town_square.Where(Function(comment) comment.from_id > 0), users)
                             End If
                         End If
                     End If
