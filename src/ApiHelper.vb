@@ -26,28 +26,27 @@ Public Class ApiHelper
 
         For Each comment In comments
             ' A positive id is a user; otherwise the group is looked up by absolute value.
-            ' reply_to_user uses the dictionary chosen by the author's sign, not its own.
+            ' reply_to_user is looked up by its own sign.
             If comment.from_id > 0 Then
                 comment.from_name = usersDic.GetSafeValue(comment.from_id)?.full_name
                 comment.from_first_name = usersDic.GetSafeValue(comment.from_id)?.first_name
                 comment.from_photo = usersDic.GetSafeValue(comment.from_id)?.photo_50
-                comment.reply_to_user_name = usersDic.GetSafeValue(comment.reply_to_user)?.full_name
-                comment.reply_to_user_first_name = usersDic.GetSafeValue(comment.reply_to_user)?.first_name
+                comment.reply_to_user_name = If(comment.reply_to_user > 0, usersDic?.GetSafeValue(comment.reply_to_user)?.full_name, groupsDic?.GetSafeValue(Math.Abs(comment.reply_to_user))?.name)
+                comment.reply_to_user_first_name = If(comment.reply_to_user > 0, usersDic?.GetSafeValue(comment.reply_to_user)?.first_name, groupsDic?.GetSafeValue(Math.Abs(comment.reply_to_user))?.name)
             Else
                 comment.from_name = groupsDic.GetSafeValue(Math.Abs(comment.from_id))?.name
                 comment.from_first_name = groupsDic.GetSafeValue(Math.Abs(comment.from_id))?.name
                 comment.from_photo = groupsDic.GetSafeValue(Math.Abs(comment.from_id))?.photo_50
-                comment.reply_to_user_name = groupsDic.GetSafeValue(Math.Abs(comment.reply_to_user))?.name
-                comment.reply_to_user_first_name = groupsDic.GetSafeValue(Math.Abs(comment.reply_to_user))?.name
+                comment.reply_to_user_name = If(comment.reply_to_user > 0, usersDic?.GetSafeValue(comment.reply_to_user)?.full_name, groupsDic?.GetSafeValue(Math.Abs(comment.reply_to_user))?.name)
+                comment.reply_to_user_first_name = If(comment.reply_to_user > 0, usersDic?.GetSafeValue(comment.reply_to_user)?.first_name, groupsDic?.GetSafeValue(Math.Abs(comment.reply_to_user))?.name)
             End If
         Next
     End Sub
 
     Public Shared Sub ProcessingAttacments(attachments As types.SetDockAttachments)
-        ' Declared outside the loop, so an attachment no branch handles keeps the previous
-        ' attachment's uri.
-        Dim imageUri = ""
         For Each attach In attachments.attachments
+            ' Each attachment starts without a uri, so a type no branch handles does not keep the previous one.
+            Dim imageUri = ""
             ' Must run first: the preview choices below read the width it assigns.
             UpdateAttachmentWidth(attach)
             If attach.type = Api.Enums.AttachmentsTypes.photo Then
@@ -124,8 +123,7 @@ Public Class ApiHelper
             End If
             If wall_post.copy_history?.Length > 0 Then
                 For Each post In wall_post.copy_history
-                    ' Marks only the first reposted entry, on every pass of the loop.
-                    wall_post.copy_history(0).IsCopyHistory = True
+                    post.IsCopyHistory = True
                     If post.source_id >= 0 Then
                         post.source_name = profiles.GetSafeValue(post.source_id)?.full_name
                         post.source_photo = profiles.GetSafeValue(post.source_id)?.photo_50
