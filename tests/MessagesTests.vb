@@ -126,6 +126,15 @@ Public Class MessagesTests
     End Sub
 
     <Fact>
+    Public Sub TheInverseVisibilityOfThreeValuesFoldsAsThatOfTwo()
+        Dim fold As New Converter.MyVisibilityMultiConverter
+        ' Visibility.Visible is 0, Visibility.Collapsed 2.
+        Assert.Equal(2, CInt(fold.Convert({0, 0}, Nothing, "inverse", Nothing)))
+        Assert.Equal(2, CInt(fold.Convert({0, 0, 0}, Nothing, "inverse", Nothing)))
+        Assert.Equal(0, CInt(fold.Convert({1, 0, 0}, Nothing, "inverse", Nothing)))
+    End Sub
+
+    <Fact>
     Public Async Function ResendSendsTheKeptRequestAndDropsTheFailedCopy() As Task
         Using server As New VkServer
             server.Answer("messages.send", "{""response"":600}")

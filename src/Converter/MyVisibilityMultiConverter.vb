@@ -9,8 +9,9 @@ Class MyVisibilityMultiConverter : Implements IMultiValueConverter
         Dim i1 = New MyVisibilityConverter()
         ' This fold is an AND over visibility. Visibility.Visible is 0, so a step is True only
         ' when both sides convert to Visible. After the first step the running value is a Boolean,
-        ' which maps back as True to Visible. At least one value is required.
-        Dim res = values.Aggregate(Function(o, o1) CByte(i1.Convert(o, targetType, parameter, culture)) = 0 AndAlso
+        ' which maps back as True to Visible; it is converted without the parameter, so "inverse"
+        ' does not flip it. At least one value is required.
+        Dim res = values.Aggregate(Function(o, o1) CByte(i1.Convert(o, targetType, If(o Is values(0), parameter, Nothing), culture)) = 0 AndAlso
                                                             CByte(i1.Convert(o1, targetType, parameter, culture)) = 0)
 
         ' The folded result is converted once more, so "inverse" applies both to each part and to
