@@ -18,6 +18,9 @@ Class ListBoxToProduct
                 it.ListBox1.ItemsSource = OtherLib.SettingSystem.RecentSmiles
                 AddHandler it.ListBox1.Loaded, AddressOf OtherLib.SettingSystem.SmilePopup1_Loaded
             End If
+            ' Removing before adding keeps each evaluation for the same list box from attaching
+            ' the handler again.
+            RemoveHandler it.ListBox1.SelectionChanged, AddressOf OtherApi.ListBox1_SelectionChanged
             AddHandler it.ListBox1.SelectionChanged, AddressOf OtherApi.ListBox1_SelectionChanged
         End If
         ' Returns "stickers" when the product has stickers, else Nothing.
