@@ -55,6 +55,8 @@ Public NotInheritable Class AuthDirect
     End Function
 
     Private Async Sub LoginButton_OnClick(sender As Object, e As RoutedEventArgs)
+        ' The one client runs one request at a time, so a click while it runs is ignored.
+        If _webClient?.IsBusy Then Return
         ErrorTextBlock.Visibility = Visibility.Collapsed
         ' The client and its credentials are created on the first click only. Later clicks reuse
         ' them.
