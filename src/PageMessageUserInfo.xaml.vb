@@ -22,7 +22,8 @@ Partial Public Class PageMessageUserInfo : Inherits UserControl : Implements ICo
     End Sub
 
     Public Overloads Sub OnNavigatedFrom(e As NavigationEventArgs) Implements IContent.OnNavigatedFrom
-
+        ' The manager outlives the page; OnNavigatedTo attaches the handler again.
+        RemoveHandler ApiClient.CurrentManagers.MessagesManager.PropertyChanged, AddressOf OnMessageManagerPropertyChanged
     End Sub
 
     Public Overloads Sub OnNavigatedTo(e As NavigationEventArgs) Implements IContent.OnNavigatedTo
