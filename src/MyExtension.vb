@@ -210,12 +210,12 @@ Module MyExtension
 
     <Extension()>
     Public Function SizeSuffix(value As Long, Optional decimalPlaces As Integer = 1) As String
-        Return ByteSizeLib.ByteSize.FromBytes(value).ToString
+        Return ByteSizeLib.ByteSize.FromBytes(value).ToString("0." & New String("#"c, decimalPlaces))
     End Function
 
     <Extension()>
     Public Function SizeSuffix(value As Integer, Optional decimalPlaces As Integer = 1) As String
-        Return ByteSizeLib.ByteSize.FromBytes(value).ToString
+        Return ByteSizeLib.ByteSize.FromBytes(value).ToString("0." & New String("#"c, decimalPlaces))
     End Function
 
     <Extension()>
