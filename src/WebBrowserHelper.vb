@@ -8,9 +8,8 @@ Public Class WebBrowserHelper
 
 
     Private Shared Sub DisableErrorChanged(ByVal d As DependencyObject, ByVal e As DependencyPropertyChangedEventArgs)
-        ' The new property value is not read. The call always passes True, so setting the
-        ' property in either direction hides script errors.
-        HideScriptErrors(TryCast(d, WebBrowser), True)
+        ' True hides script errors, False shows them again.
+        HideScriptErrors(TryCast(d, WebBrowser), CBool(e.NewValue))
     End Sub
 
     Public Shared Function GetDisableError(ByVal element As DependencyObject) As Boolean
