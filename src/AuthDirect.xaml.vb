@@ -108,5 +108,7 @@ Public NotInheritable Class AuthDirect
                 _authValidation.ShowDialog()
             End If
         End If
+        ' Closing an error reply also closes its stream, which the reader above reads from.
+        response?.Close()
     End Sub
 End Class
