@@ -175,7 +175,7 @@ Public Class BassEngine
             If levelData(1) > maxRightLevel Then
                 maxRightLevel = levelData(1)
             End If
-            If i > waveMaxPointIndexes(currentPointIndex) Then
+            If i + 2 >= waveMaxPointIndexes(currentPointIndex) Then
                 waveformCompressedPoints(currentPointIndex * 2) = maxLeftLevel
                 waveformCompressedPoints(currentPointIndex * 2 + 1) = maxRightLevel
                 maxLeftLevel = Single.MinValue
