@@ -103,4 +103,11 @@ Public Class NotificationTypeTests
         Assert.Equal(Global.MicroVK.My.Resources.SendSuccessfully, label.Convert(41, GetType(String), Nothing, Nothing))
         Assert.Equal(Global.MicroVK.My.Resources.unknown, label.Convert(0, GetType(String), Nothing, Nothing))
     End Sub
+
+    <Fact>
+    Public Sub TheOtherTypeIsColouredByABrushAsTheRestAre()
+        Dim unused = Global.MicroVK.My.MySettings.Default.OnlyFavorite
+        Dim colour As New Converter.TypeToColor
+        Assert.Equal(colour.Convert(3, GetType(Object), Nothing, Nothing).GetType(), colour.Convert(0, GetType(Object), Nothing, Nothing).GetType())
+    End Sub
 End Class

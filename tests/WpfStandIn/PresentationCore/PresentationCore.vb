@@ -85,8 +85,17 @@ Namespace System.Windows.Media
     End Class
     Public Structure Color
         Private _value As Integer
+        Public Property R As Byte
+        Public Property G As Byte
+        Public Property B As Byte
+        Public Shared Function FromArgb(a As Byte, r As Byte, g As Byte, b As Byte) As Color
+            Return New Color With {.R = r, .G = g, .B = b}
+        End Function
     End Structure
     Public Class ColorConverter
+        Public Shared Function ConvertFromString(value As String) As Object
+            Return New Color
+        End Function
     End Class
     Public Class CompositionTarget
     End Class
@@ -107,6 +116,9 @@ Namespace System.Windows.Media
     Public Class ScaleTransform
     End Class
     Public Class SolidColorBrush
+        Inherits Brush
+        Public Sub New(color As Color)
+        End Sub
     End Class
     Public Class StreamGeometry
     End Class
