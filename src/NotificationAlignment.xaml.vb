@@ -58,12 +58,12 @@ Public Class NotificationAlignment
     End Sub
 
     Function GetScreenShotFromDisplay(screen As ImageScreen) As System.Windows.Media.Imaging.BitmapSource
-        Dim imageFile As New Bitmap(200, 200, PixelFormat.Format32bppArgb)
-        Dim g As Graphics = Graphics.FromImage(imageFile)
-        ' The bitmap is 200x200, so only the top-left 200x200 pixels of the display, starting at
-        ' its Bounds origin, are kept.
-        g.CopyFromScreen(screen.Bounds.X, screen.Bounds.Y, 0, 0, screen.Bounds.Size, CopyPixelOperation.SourceCopy) 'Собственно, сделальная на основе данного фрагмента рабочего стола всего лишь "фотография" экрана(ImageFile)
-        imageFile.Save(IO.Path.Combine(IO.Path.GetTempPath(), "MicroVK screen preview.png"), ImageFormat.Png)
-        Return BitmapEx.BitmapToImageSource(imageFile)
+        Using imageFile As New Bitmap(200, 200, PixelFormat.Format32bppArgb), g As Graphics = Graphics.FromImage(imageFile)
+            ' The bitmap is 200x200, so only the top-left 200x200 pixels of the display, starting at
+            ' its Bounds origin, are kept.
+            g.CopyFromScreen(screen.Bounds.X, screen.Bounds.Y, 0, 0, screen.Bounds.Size, CopyPixelOperation.SourceCopy) 'Собственно, сделальная на основе данного фрагмента рабочего стола всего лишь "фотография" экрана(ImageFile)
+            imageFile.Save(IO.Path.Combine(IO.Path.GetTempPath(), "MicroVK screen preview.png"), ImageFormat.Png)
+            Return BitmapEx.BitmapToImageSource(imageFile)
+        End Using
     End Function
 End Class

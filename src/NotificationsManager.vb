@@ -97,7 +97,7 @@ Public Class NotificationsManager
 
                     If NoticeSetting IsNot Nothing Then
                         Dim IsFav = NoticeSetting.Favorite AndAlso NoticeSetting.ActiveNotifications?.Contains(notification.type)
-                        If IsFav AndAlso Notify Then
+                        If IsFav Then
                             Notify = True
                         End If
 

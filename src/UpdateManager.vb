@@ -25,9 +25,8 @@ Public Class UpdateManager
                     Dim cupdNotify As New ControlNotificationMicroVk()
                     Dim updRez As New types.Notification()
                     updRez.title = "MicroVK"
-                    ' The toast reports an update only when it is also marked required. The flyout
-                    ' below appears for any available update.
-                    updRez.text = If(ui.UpdateAvailable AndAlso ui.IsUpdateRequired, My.Resources.UpdateAvailable, My.Resources.latest_version)
+                    ' The toast reports any available update, as the flyout below does.
+                    updRez.text = If(ui.UpdateAvailable, My.Resources.UpdateAvailable, My.Resources.latest_version)
                     cupdNotify.DataContext = updRez
                     updNotify.Content = cupdNotify
                     OtherApi.GrowlNotifiactions1.AddNotification(updNotify)
@@ -41,14 +40,13 @@ Public Class UpdateManager
                 End If
             End If
         Catch ex As Exception
-            ' Any failure in the check is reported to the user as already being on the latest
-            ' version.
+            ' Any failure in the check is reported to the user with its message.
             If (showResult)
                 Dim updNotify As New WPFGrowlNotification.Notification()
                 Dim cupdNotify As New ControlNotificationMicroVk()
                 Dim updRez As New types.Notification()
                 updRez.title = "MicroVK"
-                updRez.text = My.Resources.latest_version
+                updRez.text = ex.Message
                 cupdNotify.DataContext = updRez
                 updNotify.Content = cupdNotify
                 OtherApi.GrowlNotifiactions1.AddNotification(updNotify)

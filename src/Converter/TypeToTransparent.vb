@@ -10,7 +10,7 @@ Class TypeToTransparent
         ' example, #80112233 gives 128/255, about 0.5. Null and "other" give 1.
         Dim v As Integer = value
         If value Is Nothing OrElse v = Api.Ex.VkNotificationType.other Then
-            Return 1
+            Return 1.0
         Else
             Dim sss = My.Settings.PropertyValues("NColor" & v).PropertyValue.ToString
             Dim c = CType(ColorConverter.ConvertFromString(sss), Color)

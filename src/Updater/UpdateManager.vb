@@ -32,6 +32,9 @@ Public Class UpdateManager
 
             MetricaManager.ReportError(ee.Message, ee)
 
+            ' A failed check is shown as its error, not as the latest version.
+            If showResult Then NotificationsManager.AddNotification(New ControlNotificationMicroVk(), "MicroVK", ee.Message)
+            showResult = False
         End Try
 
         ' Path is relative to the working directory; the button shows whenever the file exists.

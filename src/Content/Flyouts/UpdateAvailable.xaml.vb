@@ -102,10 +102,15 @@ Public NotInheritable Class UpdateAvailable
 
     ''' <summary>
     ''' Because this is Shared, the delegate is the same from any panel instance, so the
-    ''' RemoveHandler above always matches it. Every completion leads to a restart.
+    ''' RemoveHandler above always matches it. Only a completed update leads to a restart; an
+    ''' error is shown.
     ''' </summary>
     Private Shared Sub CurrentDeployment_UpdateCompleted(sender As Object, e As AsyncCompletedEventArgs)
-        OtherApi.Restart()
+        If e.Error IsNot Nothing Then
+            NotificationsManager.AddNotification(New ControlNotificationMicroVk(), "MicroVK", e.Error.Message)
+        ElseIf Not e.Cancelled Then
+            OtherApi.Restart()
+        End If
     End Sub
 
     Private Sub InstallNetButton_OnClick(sender As Object, e As RoutedEventArgs)
