@@ -26,20 +26,18 @@ Public Class ApiHelper
 
         For Each comment In comments
             ' A positive id is a user; otherwise the group is looked up by absolute value.
-            ' reply_to_user is looked up by its own sign.
             If comment.from_id > 0 Then
                 comment.from_name = usersDic.GetSafeValue(comment.from_id)?.full_name
                 comment.from_first_name = usersDic.GetSafeValue(comment.from_id)?.first_name
                 comment.from_photo = usersDic.GetSafeValue(comment.from_id)?.photo_50
-                comment.reply_to_user_name = If(comment.reply_to_user > 0, usersDic?.GetSafeValue(comment.reply_to_user)?.full_name, groupsDic?.GetSafeValue(Math.Abs(comment.reply_to_user))?.name)
-                comment.reply_to_user_first_name = If(comment.reply_to_user > 0, usersDic?.GetSafeValue(comment.reply_to_user)?.first_name, groupsDic?.GetSafeValue(Math.Abs(comment.reply_to_user))?.name)
             Else
                 comment.from_name = groupsDic.GetSafeValue(Math.Abs(comment.from_id))?.name
                 comment.from_first_name = groupsDic.GetSafeValue(Math.Abs(comment.from_id))?.name
                 comment.from_photo = groupsDic.GetSafeValue(Math.Abs(comment.from_id))?.photo_50
-                comment.reply_to_user_name = If(comment.reply_to_user > 0, usersDic?.GetSafeValue(comment.reply_to_user)?.full_name, groupsDic?.GetSafeValue(Math.Abs(comment.reply_to_user))?.name)
-                comment.reply_to_user_first_name = If(comment.reply_to_user > 0, usersDic?.GetSafeValue(comment.reply_to_user)?.first_name, groupsDic?.GetSafeValue(Math.Abs(comment.reply_to_user))?.name)
             End If
+            ' reply_to_user is looked up by its own sign.
+            comment.reply_to_user_name = If(comment.reply_to_user > 0, usersDic?.GetSafeValue(comment.reply_to_user)?.full_name, groupsDic?.GetSafeValue(Math.Abs(comment.reply_to_user))?.name)
+            comment.reply_to_user_first_name = If(comment.reply_to_user > 0, usersDic?.GetSafeValue(comment.reply_to_user)?.first_name, groupsDic?.GetSafeValue(Math.Abs(comment.reply_to_user))?.name)
         Next
     End Sub
 

@@ -32,20 +32,16 @@ Namespace Api.Ex
                     comment.from_name = usersDict.GetSafeValue(comment.from_id)?.full_name
                     comment.from_first_name = usersDict.GetSafeValue(comment.from_id)?.first_name
                     comment.from_photo = usersDict.GetSafeValue(comment.from_id)?.photo_50
-
-                    ' In both branches the reply target is looked up by its own sign, among users or
-                    ' groups.
-                    comment.reply_to_user_name = If(comment.reply_to_user > 0, usersDict?.GetSafeValue(comment.reply_to_user)?.full_name, groupsDict?.GetSafeValue(Math.Abs(comment.reply_to_user))?.Name)
-                    comment.reply_to_user_first_name = If(comment.reply_to_user > 0, usersDict?.GetSafeValue(comment.reply_to_user)?.first_name, groupsDict?.GetSafeValue(Math.Abs(comment.reply_to_user))?.Name)
                 Else
                     ' Groups have no first name, so Name fills both name fields.
                     comment.from_name = groupsDict.GetSafeValue(Math.Abs(comment.from_id))?.Name
                     comment.from_first_name = groupsDict.GetSafeValue(Math.Abs(comment.from_id))?.Name
                     comment.from_photo = groupsDict.GetSafeValue(Math.Abs(comment.from_id))?.photo_50
-
-                    comment.reply_to_user_name = If(comment.reply_to_user > 0, usersDict?.GetSafeValue(comment.reply_to_user)?.full_name, groupsDict?.GetSafeValue(Math.Abs(comment.reply_to_user))?.Name)
-                    comment.reply_to_user_first_name = If(comment.reply_to_user > 0, usersDict?.GetSafeValue(comment.reply_to_user)?.first_name, groupsDict?.GetSafeValue(Math.Abs(comment.reply_to_user))?.Name)
                 End If
+
+                ' The reply target is looked up by its own sign, among users or groups.
+                comment.reply_to_user_name = If(comment.reply_to_user > 0, usersDict?.GetSafeValue(comment.reply_to_user)?.full_name, groupsDict?.GetSafeValue(Math.Abs(comment.reply_to_user))?.Name)
+                comment.reply_to_user_first_name = If(comment.reply_to_user > 0, usersDict?.GetSafeValue(comment.reply_to_user)?.first_name, groupsDict?.GetSafeValue(Math.Abs(comment.reply_to_user))?.Name)
             Next
         End Sub
 
