@@ -9,13 +9,6 @@ Public Class PostsTests
         MyJsonConvert.Init()
     End Sub
 
-    Private Shared Async Function WaitFor(condition As Func(Of Boolean)) As Task
-        For i = 1 To 100
-            If condition() Then Return
-            Await Task.Delay(20)
-        Next
-    End Function
-
     <Fact>
     Public Async Function WallCommentsGoOnAfterTheLastShownWithTheirAuthors() As Task
         Using server As New VkServer
@@ -76,33 +69,20 @@ Public Class PostsTests
             server.Answer("likes.delete", "{""response"":{""likes"":2}}")
             Dim likes As New likes With {.count = 2}
 
-            ApiClient.CurrentClient.Likes.LikeToggle(likes, LikeTypes.photo_comment, -5, 44)
-            Await WaitFor(Function() likes.user_likes)
+            Await ApiClient.CurrentClient.Likes.LikeToggle(likes, LikeTypes.photo_comment, -5, 44)
 
+            Assert.True(likes.user_likes)
             Assert.Equal(3, likes.count)
             Dim add = server.Form("likes.add")
             Assert.Equal("photo_comment", add("type"))
             Assert.Equal("-5", add("owner_id"))
             Assert.Equal("44", add("item_id"))
 
-            ApiClient.CurrentClient.Likes.LikeToggle(likes, LikeTypes.comment, -5, 44)
-            Await WaitFor(Function() Not likes.user_likes)
+            Await ApiClient.CurrentClient.Likes.LikeToggle(likes, LikeTypes.comment, -5, 44)
 
+            Assert.False(likes.user_likes)
             Assert.Equal(2, likes.count)
             Assert.Equal("-5", server.Form("likes.delete")("owner_id"))
-        End Using
-    End Function
-
-    <Fact>
-    Public Async Function AnAwaitedLikeToggleHasUpdatedTheLikes() As Task
-        Using server As New VkServer
-            server.Answer("likes.add", "{""response"":{""likes"":6}}")
-            Dim likes As New likes With {.count = 5}
-
-            Await ApiClient.CurrentClient.Likes.LikeToggle(likes, LikeTypes.post, 5, 8)
-
-            Assert.True(likes.user_likes)
-            Assert.Equal(6, likes.count)
         End Using
     End Function
 
@@ -112,13 +92,7 @@ Public Class PostsTests
             server.Answer("likes.add", "{""response"":{""likes"":0}}")
             Dim likes As New likes With {.count = 2}
 
-            ApiClient.CurrentClient.Likes.LikeToggle(likes, LikeTypes.post, 5, 7)
-            Await WaitFor(Function()
-                              SyncLock server.Requests
-                                  Return server.Requests.Any(Function(r) r.Key = "likes.add")
-                              End SyncLock
-                          End Function)
-            Await Task.Delay(200)
+            Await ApiClient.CurrentClient.Likes.LikeToggle(likes, LikeTypes.post, 5, 7)
 
             Assert.False(likes.user_likes)
             Assert.Equal(2, likes.count)
