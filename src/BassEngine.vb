@@ -12,7 +12,7 @@ Public Class BassEngine
 
     Private stream As Integer
     Private ReadOnly _maxFft As Integer
-    Private Const FftDataSize1 As Integer = 2048
+    Private Const FftDataSize As Integer = 2048
     Private _sampleFrequency As Integer = 44100
 
     Private _waveformGenerateWorker As BackgroundWorker
@@ -20,14 +20,14 @@ Public Class BassEngine
     Private Const WaveformCompressedPointCount As Integer = 2000
     Private _pendingWaveformPath As String
     Private _Path As String
-    Private _waveformData1 As Single()
+    Private _waveformData As Single()
     Private repeatStart As TimeSpan
     Private inRepeatSet As Boolean
 
     Public Sub New(stream As Integer)
         Me.stream = stream
         ' For FFT2048, BASS returns 1024 magnitudes, the lower half of the 2048-point
-        ' transform that FftDataSize1 describes.
+        ' transform that FftDataSize describes.
         _maxFft = CInt(BASSData.BASS_DATA_FFT2048)
         Dim info As New BASS_CHANNELINFO()
         Bass.BASS_ChannelGetInfo(stream, info)
@@ -230,14 +230,14 @@ Public Class BassEngine
 
     Public Property WaveformData As Single() Implements IWaveformPlayer.WaveformData
         Get
-            Return _waveformData1
+            Return _waveformData
         End Get
         Set(Value As Single())
-            Dim oldValue As Single() = _waveformData1
-            _waveformData1 = Value
+            Dim oldValue As Single() = _waveformData
+            _waveformData = Value
             ' This compares array references, so a new array with equal contents still raises
             ' the change.
-            If Not _waveformData1.Equals(oldValue) Then
+            If Not _waveformData.Equals(oldValue) Then
                 NotifyPropertyChanged("WaveformData")
             End If
         End Set
@@ -258,7 +258,7 @@ Public Class BassEngine
 
     Public Function GetFFTFrequencyIndex(frequency As Integer) As Integer Implements ISpectrumPlayer.GetFFTFrequencyIndex
         ' At 44100 Hz, 1000 Hz maps to about bin 46 (1000 × 2048 / 44100).
-        Return Utils.FFTFrequency2Index(frequency, FftDataSize1, _sampleFrequency)
+        Return Utils.FFTFrequency2Index(frequency, FftDataSize, _sampleFrequency)
     End Function
 
     'Private class
@@ -266,9 +266,9 @@ Public Class BassEngine
         Private m_Points As Integer
         Private m_Path As String
 
-        Public Sub New(points__1 As Integer, path__2 As String)
-            Points = points__1
-            Path = path__2
+        Public Sub New(points As Integer, path As String)
+            Me.Points = points
+            Me.Path = path
         End Sub
 
         Public Property Points As Integer

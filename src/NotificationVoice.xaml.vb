@@ -49,7 +49,7 @@ Public NotInheritable Class NotificationVoice
 
 
     Private Sub TestButton_OnClick(sender As Object, e As RoutedEventArgs)
-        Speak.lp(VoiceTestTextBox.Text)
+        Speak.Say(VoiceTestTextBox.Text)
     End Sub
 
 End Class

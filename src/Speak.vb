@@ -16,7 +16,7 @@ Public Module Speak
     ''' Speaks the text without waiting for it to end, cutting short what is still being spoken. A
     ''' saved voice that is no longer installed or enabled leaves the current voice.
     ''' </summary>
-    Public Sub lp(text As String)
+    Public Sub Say(text As String)
         Init()
         Dim voice = SpeechSynthesizer1.GetInstalledVoices().FirstOrDefault(Function(v) v.Enabled AndAlso v.VoiceInfo.Name = My.Settings.Voice)
         If voice IsNot Nothing Then SpeechSynthesizer1.SelectVoice(voice.VoiceInfo.Name)

@@ -12,34 +12,34 @@ Public NotInheritable Class VoiceRecorder
 
     Public File As String
 
-    Private _isPlaying1 As Boolean
+    Private _isPlaying As Boolean
 
     Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
 
     ''' <summary>
     ''' Passed as the length to BASS_ChannelGetData to request FFT data; its size must agree with
-    ''' fftDataSize1.
+    ''' fftDataSize.
     ''' </summary>
-    Private Const Indexirc As Integer = &H80000000 Or &H3 'TAG_FFT2048 
+    Private Const FftDataFlag As Integer = &H80000000 Or &H3 'TAG_FFT2048 
 
     Public Property IsPlaying As Boolean Implements ISoundPlayer.IsPlaying
         Get
-            Return _isPlaying1
+            Return _isPlaying
         End Get
         Set(value As Boolean)
-            Dim oldValue = _isPlaying1
-            _isPlaying1 = value
+            Dim oldValue = _isPlaying
+            _isPlaying = value
             ' Notifies only on a real change, so listeners don't get repeated events for the same
             ' state.
-            If oldValue <> _isPlaying1 Then NotifyPropertyChanged("IsPlaying")
+            If oldValue <> _isPlaying Then NotifyPropertyChanged("IsPlaying")
         End Set
     End Property
 
     Private _playStream As Integer
 
-    Private fftDataSize1 As Integer = 2048
+    Private fftDataSize As Integer = 2048
 
-    Private maxFFT As Integer = Indexirc
+    Private maxFFT As Integer = FftDataFlag
     Private sampleFrequency As Integer = 44100
 
     Private _timerPlayer1 As Windows.Threading.DispatcherTimer
@@ -149,9 +149,9 @@ Public NotInheritable Class VoiceRecorder
     End Function
 
     Public Function GetFFTFrequencyIndex(frequency As Integer) As Integer Implements ISpectrumPlayer.GetFFTFrequencyIndex
-        ' Index mapping depends on fftDataSize1 and sampleFrequency matching the FFT size and
+        ' Index mapping depends on fftDataSize and sampleFrequency matching the FFT size and
         ' record rate.
-        Return Utils.FFTFrequency2Index(frequency, fftDataSize1, sampleFrequency)
+        Return Utils.FFTFrequency2Index(frequency, fftDataSize, sampleFrequency)
     End Function
 
     Private Sub StopAndPlayCheckBox_OnClick(sender As Object, e As RoutedEventArgs)
