@@ -93,27 +93,27 @@ Public Class AttachmentsWrapPanel : Inherits Panel
     End Function
 
     Protected Overrides Function ArrangeOverride(finalSize As Size) As Size
-        Dim num1 As Double = 0.0R
-        Dim num2 As Double = 0.0R
-        Dim num3 As Double = 0.0R
+        Dim x As Double = 0.0R
+        Dim y As Double = 0.0R
+        Dim bottom As Double = 0.0R
         For i = 0 To InternalChildren.Count - 1
             Dim uiElement = InternalChildren(i)
             ' Rows are rebuilt from the measured widths, with 5 px of slack for rounding. Each new
             ' row starts below the previous item's height.
-            If num1 + uiElement.DesiredSize.Width > finalSize.Width + 5 Then
+            If x + uiElement.DesiredSize.Width > finalSize.Width + 5 Then
                 If InternalChildren.Count > 0 AndAlso i > 0 Then
-                    num2 += InternalChildren(i - 1).DesiredSize.Height
+                    y += InternalChildren(i - 1).DesiredSize.Height
                 Else
-                    num2 += uiElement.DesiredSize.Height
+                    y += uiElement.DesiredSize.Height
                 End If
-                num1 = 0.0R
+                x = 0.0R
             End If
-            uiElement.Arrange(New Rect(num1, num2, uiElement.DesiredSize.Width, uiElement.DesiredSize.Height))
-            num1 += uiElement.DesiredSize.Width
-            num3 = num2 + uiElement.DesiredSize.Height
+            uiElement.Arrange(New Rect(x, y, uiElement.DesiredSize.Width, uiElement.DesiredSize.Height))
+            x += uiElement.DesiredSize.Width
+            bottom = y + uiElement.DesiredSize.Height
         Next
         ' The reported width is always 400.
-        Return New Size(400.0R, num3)
+        Return New Size(400.0R, bottom)
     End Function
 
 End Class

@@ -49,19 +49,19 @@ Public NotInheritable Class CopyAndSaveLinkControl
     ''' An empty name returns early and leaves both text blocks as they were.
     ''' </summary>
     Private Shared Sub OnFileNameChanged(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
-        Dim stringOtherType = TryCast(e.NewValue, String)
-        If stringOtherType.IsNullOrEmpty Then Return
+        Dim name = TryCast(e.NewValue, String)
+        If name.IsNullOrEmpty Then Return
 
-        If stringOtherType.IndexOf("/", StringComparison.Ordinal) >= 0 Then
+        If name.IndexOf("/", StringComparison.Ordinal) >= 0 Then
             ' Only the part after the last slash is kept: "docs/report.pdf" becomes "report.pdf".
-            stringOtherType = stringOtherType.SplitEx("/").LastOrDefault
+            name = name.SplitEx("/").LastOrDefault
         End If
 
-        TryCast(d, CopyAndSaveLinkControl).FileNameBlock.Text = stringOtherType
-        If stringOtherType.IndexOf(".", StringComparison.Ordinal) >= 0 Then
+        TryCast(d, CopyAndSaveLinkControl).FileNameBlock.Text = name
+        If name.IndexOf(".", StringComparison.Ordinal) >= 0 Then
 
             ' Only the part after the last dot counts: "archive.tar.gz" shows "GZ".
-            Dim ext As String = stringOtherType?.SplitEx(".").LastOrDefault
+            Dim ext As String = name?.SplitEx(".").LastOrDefault
             If Not ext.IsNullOrEmpty Then
                 TryCast(d, CopyAndSaveLinkControl).ExtTextBlock.Text = ext.ToUpper
             End If

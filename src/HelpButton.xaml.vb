@@ -1,14 +1,14 @@
 Imports System.Windows.Controls.Primitives
 
 Public NotInheritable Class HelpButton
-    Private _tipText1 As String
+    Private _tipText As String
 
     Property TipText As String
         Get
-            Return _tipText1
+            Return _tipText
         End Get
         Set(value As String)
-            _tipText1 = value
+            _tipText = value
             ' TipText is a plain property, so it is pushed into the text block by hand and cannot
             ' be a binding target.
             TipTextBlock.Text = value

@@ -172,12 +172,12 @@ Public Class ProtocolHandler
         If nameDialog.CompactViewCheckBox.IsChecked Then url &= "&compact=1"
         nameDialog.Close()
 
-        Dim programFiles = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)
-        Dim programFilesLocal = Path.Combine(Path.Combine(programFiles, "MicroVK"), "Icons")
-        If Not Directory.Exists(programFilesLocal) Then Directory.CreateDirectory(programFilesLocal)
+        Dim localAppData = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)
+        Dim iconsFolder = Path.Combine(Path.Combine(localAppData, "MicroVK"), "Icons")
+        If Not Directory.Exists(iconsFolder) Then Directory.CreateDirectory(iconsFolder)
         Dim desktopDirectory = Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory)
-        Dim imagePath = Path.Combine(programFilesLocal, iconName + ".jpg")
-        Dim icoPath = Path.Combine(programFilesLocal, iconName + ".ico")
+        Dim imagePath = Path.Combine(iconsFolder, iconName + ".jpg")
+        Dim icoPath = Path.Combine(iconsFolder, iconName + ".ico")
         If Not imgUrl.IsNullOrEmpty() Then
             ' Overwrites any earlier download. The timeout is 5000 ms.
             My.Computer.Network.DownloadFile(imgUrl, imagePath, "", "", True, 5000, True)

@@ -24,8 +24,8 @@ Module MyExtension
         If InStr(fragment, name & "=") > 0 Then
             ' Index 1 exists because InStr has just found the separator. The value runs to the
             ' next delimiter and is URL-decoded: "a=1&b=x%20y" with "b" gives "x y".
-            Dim str2 = SplitEx(fragment, name & "=")(1)
-            Return NetHelper.UrlDecode(SplitEx(str2, delim)(0))
+            Dim rest = SplitEx(fragment, name & "=")(1)
+            Return NetHelper.UrlDecode(SplitEx(rest, delim)(0))
         End If
         Return ""
     End Function

@@ -8,7 +8,7 @@ Public Class PathHelper
         Return Path.Combine(OtherLib.SettingSystem.RootPath, name)
     End Function
 
-    Public Shared Function aToRelativeExe(name As String) As String
+    Public Shared Function ToRelativeExe(name As String) As String
         Return Path.Combine(DeploymentManager.ExeFolder, name)
     End Function
 End Class
