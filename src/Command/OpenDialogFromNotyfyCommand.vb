@@ -13,9 +13,9 @@ Class OpenDialogFromNotyfyCommand
     ''' restores, shows and activates the main window.
     ''' </summary>
     Public Sub Execute(parameter As Object) Implements ICommand.Execute
-        Dim notifycation = TryCast(parameter, NotificationModel)
-        If notifycation Is Nothing Then Return
-        Api.Ex.ApiClients.ApiClient.CurrentManagers.MessagesManager.OpenDialog(notifycation.user_id, notifycation.chat_id, "", "", 0)
+        Dim notification = TryCast(parameter, NotificationModel)
+        If notification Is Nothing Then Return
+        Api.Ex.ApiClients.ApiClient.CurrentManagers.MessagesManager.OpenDialog(notification.user_id, notification.chat_id, "", "", 0)
         Call New ShowWindowCommand().Execute(Nothing)
     End Sub
     Public Function CanExecute(parameter As Object) As Boolean Implements ICommand.CanExecute

@@ -13,16 +13,16 @@ Class HideTypingTextBlock
         If (values(0) Is Nothing) Then
             Return ""
         End If
-        Dim val0 As String = values(0).ToString()
-        Dim tx = TryCast(values(2), TextBlock)
-        Dim ma = TryCast(values(1), Managers.MessagesManager.MicroVKDialog)
-        If (val0 = "....." AndAlso Not values(1) Is Nothing) Then
-            ma?.SetActivity(False)
+        Dim typingText As String = values(0).ToString()
+        Dim textBlock = TryCast(values(2), TextBlock)
+        Dim dialog = TryCast(values(1), Managers.MessagesManager.MicroVKDialog)
+        If (typingText = "....." AndAlso Not values(1) Is Nothing) Then
+            dialog?.SetActivity(False)
 
-            tx.Tag = ""
+            textBlock.Tag = ""
             Return "....."
         Else
-            Return ma?.TypingUserName & " " & My.Resources.is_typing & val0
+            Return dialog?.TypingUserName & " " & My.Resources.is_typing & typingText
         End If
     End Function
 

@@ -11,9 +11,9 @@ Class LastActivityToStringConverter
 
     Public Function Convert(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IValueConverter.Convert
         If ModernUIHelper.IsInDesignMode Then Return ""
-        Dim it As MyTabItem = TryCast(value, MyTabItem)
+        Dim tab As MyTabItem = TryCast(value, MyTabItem)
         ' The user id comes from the "user_id" parameter in the tab's description.
-        Dim id As Integer = it.Description.GetIntParameter("user_id")
+        Dim id As Integer = tab.Description.GetIntParameter("user_id")
         Dim dialog As MessagesManager.MicroVKDialog = ApiClient.CurrentManagers.MessagesManager.GetDialogForPeerId(id)
         Dim user = UserManager.GetUser(id)
         ' Last activity shows only for one-to-one user dialogs. Chats and dialogs without a

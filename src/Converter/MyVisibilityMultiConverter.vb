@@ -6,17 +6,17 @@ Namespace Converter
 Class MyVisibilityMultiConverter : Implements IMultiValueConverter
 
     Public Function Convert(values As Object(), targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IMultiValueConverter.Convert
-        Dim i1 = New MyVisibilityConverter()
+        Dim converter = New MyVisibilityConverter()
         ' This fold is an AND over visibility. Visibility.Visible is 0, so a step is True only
         ' when both sides convert to Visible. After the first step the running value is a Boolean,
         ' which maps back as True to Visible; it is converted without the parameter, so "inverse"
         ' does not flip it. At least one value is required.
-        Dim res = values.Aggregate(Function(o, o1) CByte(i1.Convert(o, targetType, If(o Is values(0), parameter, Nothing), culture)) = 0 AndAlso
-                                                            CByte(i1.Convert(o1, targetType, parameter, culture)) = 0)
+        Dim res = values.Aggregate(Function(o, o1) CByte(converter.Convert(o, targetType, If(o Is values(0), parameter, Nothing), culture)) = 0 AndAlso
+                                                            CByte(converter.Convert(o1, targetType, parameter, culture)) = 0)
 
         ' The folded result is converted once more, so "inverse" applies both to each part and to
         ' the final result. A single value is converted only here.
-        Return i1.Convert(res, targetType, parameter, culture)
+        Return converter.Convert(res, targetType, parameter, culture)
     End Function
 
     Public Function ConvertBack(value As Object, targetTypes() As Type, parameter As Object, culture As CultureInfo) As Object() Implements IMultiValueConverter.ConvertBack

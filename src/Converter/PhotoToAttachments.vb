@@ -9,11 +9,11 @@ Class PhotoToAttachments
         ' The value must be a list of photos. Each photo is wrapped in a photo-type attachment,
         ' keeping order, and an empty list gives an empty set.
         Dim photos As List(Of photo) = value
-        Dim flp As New List(Of attachment)
-        For Each at In photos
-            flp.Add(New attachment With {.type = Api.Enums.AttachmentsTypes.photo, .photo = at})
+        Dim attachments As New List(Of attachment)
+        For Each item In photos
+            attachments.Add(New attachment With {.type = Api.Enums.AttachmentsTypes.photo, .photo = item})
         Next
-        Return New SetDockAttachments With {.attachments = flp}
+        Return New SetDockAttachments With {.attachments = attachments}
     End Function
 
     Public Function ConvertBack(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IValueConverter.ConvertBack
