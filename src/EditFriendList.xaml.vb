@@ -34,8 +34,8 @@ Public NotInheritable Class EditFriendList
         FriendSelectControl1.Mode = FriendSelectControl.FriendSelectMode.Friends
         ' The id is kept so the save handler edits the same list.
         _listId = e.Fragment.GetIntParameter("id")
-        Dim s = (Await ApiClient.CurrentClient.Friends.Get("", "", "", Nothing, "", _listId, "hints"))?.items
-        FriendSelectControl1.SetSelectedUsers(s.ToObservableCollection)
+        Dim members = (Await ApiClient.CurrentClient.Friends.Get("", "", "", Nothing, "", _listId, "hints"))?.items
+        FriendSelectControl1.SetSelectedUsers(members.ToObservableCollection)
         ' GetParameter already URL-decodes the name.
         ListNameTextBox.Text = e.Fragment.GetParameter("name")
 
@@ -44,10 +44,10 @@ Public NotInheritable Class EditFriendList
     Private Async Sub FriendsListSave_OnClick(sender As Object, e As RoutedEventArgs)
         ' FriendsList1 is the baseline the selection is compared against. A duplicate id makes
         ' ToDictionary throw.
-        Dim userCore = FriendSelectControl1.FriendsList1.ToDictionary(Function(user) user.id)
+        Dim baseline = FriendSelectControl1.FriendsList1.ToDictionary(Function(user) user.id)
         ' Baseline {1,2} and selection {2,3} give addList [3] and deleteList [1].
-        Dim addList = FriendSelectControl1.FriendDictionary.Where(Function(pair) Not userCore.ContainsKey(pair.Key)).Select(Function(pair) pair.Key).ToList
-        Dim deleteList = userCore.Where(Function(pair) Not FriendSelectControl1.FriendDictionary.ContainsKey(pair.Key)).Select(Function(pair) pair.Key).ToList
+        Dim addList = FriendSelectControl1.FriendDictionary.Where(Function(pair) Not baseline.ContainsKey(pair.Key)).Select(Function(pair) pair.Key).ToList
+        Dim deleteList = baseline.Where(Function(pair) Not FriendSelectControl1.FriendDictionary.ContainsKey(pair.Key)).Select(Function(pair) pair.Key).ToList
         Await ApiClient.CurrentClient.Friends.EditList(ListNameTextBox.Text, _listId, addList, deleteList)
         ' The flyout closes only after EditList completes. If it throws, the flyout stays open.
         OtherApi.MyWindow1.Flyout1.IsOpen = False

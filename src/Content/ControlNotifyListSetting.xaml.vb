@@ -79,20 +79,20 @@ Public NotInheritable Class ControlNotifyListSetting
     End Sub
 
     Private Async Sub SetSelectedFriends()
-        Dim ss As List(Of NoticeSettings)
+        Dim stored As List(Of NoticeSettings)
         ' Index 0 loads all rows, 1 loads favourites, and any other index loads ignored.
         If FriendsListBox1.SelectedIndex = 0 Then
-            ss = Await MicroVKDB.Client.Table(Of NoticeSettings).ToListAsync()
+            stored = Await MicroVKDB.Client.Table(Of NoticeSettings).ToListAsync()
         ElseIf FriendsListBox1.SelectedIndex = 1 Then
-            ss = Await MicroVKDB.Client.Table(Of NoticeSettings).Where(Function(s) s.Favorite).ToListAsync()
+            stored = Await MicroVKDB.Client.Table(Of NoticeSettings).Where(Function(s) s.Favorite).ToListAsync()
         Else
-            ss = Await MicroVKDB.Client.Table(Of NoticeSettings).Where(Function(s) s.Ignore).ToListAsync()
+            stored = Await MicroVKDB.Client.Table(Of NoticeSettings).Where(Function(s) s.Ignore).ToListAsync()
         End If
 
-        If ss IsNot Nothing AndAlso ss.Any() Then
+        If stored IsNot Nothing AndAlso stored.Any() Then
             ' An Id starting with "c" is a chat: "c25" gives chat_id 25 and id 0, while "123"
             ' gives id 123 and chat_id 0.
-            Dim selectedFriends = ss.Select(
+            Dim selectedFriends = stored.Select(
                 Function(settings) New UserSelect With{
                     .id = If(settings.Id.StartsWith("c", StringComparison.Ordinal), 0, settings.Id.ToInt()),
                     .chat_id = If(settings.Id.StartsWith("c", StringComparison.Ordinal), settings.Id.Substring(1).ToInt(), 0),
@@ -120,11 +120,11 @@ Public NotInheritable Class ControlNotifyListSetting
         If FriendSelectControl1.SelectedUser Is Nothing Then Return
         ' Builds the same Id format that SetSelectedFriends parses, so the lookup finds the stored
         ' row.
-        Dim datum = If(FriendSelectControl1.SelectedUser.chat_id > 0,
+        Dim settingId = If(FriendSelectControl1.SelectedUser.chat_id > 0,
                        "c" & FriendSelectControl1.SelectedUser.chat_id,
                        FriendSelectControl1.SelectedUser.id.ToString)
         Dim setting As NoticeSettings = Await MicroVKDB.Client.Table(Of NoticeSettings)().
-            Where(Function(s) s.Id = datum).
+            Where(Function(s) s.Id = settingId).
             FirstOrDefaultAsync()
         Dim removed As Boolean = FriendSelectControl1.SelectedUser.IsSelected
         ' Only an unchecked contact with a stored row is deleted; checking a contact stores

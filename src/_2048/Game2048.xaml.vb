@@ -112,8 +112,8 @@ Partial Public Class Game2048
         Return tile
     End Function
 
-    Private Shared Sub Animate(sb As Storyboard, tile As Border, path As String, from1 As Double, to1 As Double)
-        Dim a = Animation.CreateDoubleAnimation(from1, to1, AnimationTicks)
+    Private Shared Sub Animate(sb As Storyboard, tile As Border, path As String, fromValue As Double, toValue As Double)
+        Dim a = Animation.CreateDoubleAnimation(fromValue, toValue, AnimationTicks)
         Storyboard.SetTarget(a, tile)
         Storyboard.SetTargetProperty(a, Animation.CreatePropertyPath(path))
         sb.Children.Add(a)
