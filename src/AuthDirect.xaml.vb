@@ -85,9 +85,7 @@ Public NotInheritable Class AuthDirect
             ' The reply is {"access_token":…,"expires_in":…,"user_id":…}.
             Dim reply As JObject = JObject.Parse(responseText)
             Await SignIn(reply("access_token").ToString(), reply("user_id").ToString())
-        Catch exception As WebException
-            Dim responseException As WebException = exception
-
+        Catch responseException As WebException
             ' TryCast yields Nothing for failures without an HTTP reply, such as a lost
             ' connection. Those skip the validation check.
             response = TryCast(responseException.Response, HttpWebResponse)

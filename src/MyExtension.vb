@@ -102,12 +102,11 @@ Module MyExtension
 
         ' With content scrolling, the panel inside the ItemsPresenter does the scrolling.
         ' Otherwise the presenter itself does.
-        Dim sv As IScrollInfo = If(viewport.CanContentScroll,
+        Dim scrollInfo As IScrollInfo = If(viewport.CanContentScroll,
             If(TryCast(viewport.Content, IScrollInfo),
                If(TryCast(FirstVisualChild(TryCast(viewport.Content, ItemsPresenter)), IScrollInfo), viewport)),
             viewport)
 
-        Dim scrollInfo = sv
         Dim renderSize = container.RenderSize
         Dim elementOffset =
             container.TransformToVisual(CType(scrollInfo, UIElement)).Transform(New Point(renderSize.Width / 2, 0))
@@ -222,17 +221,14 @@ Module MyExtension
     Public Function CastToEnum(Of T As Structure)(value As [Enum]) As T
         ' The conversion maps by member name, not by numeric value. A name that T lacks yields T's
         ' default value.
-        Dim Str = value.ToString
-        Dim _default = CType(Nothing, T)
-        Dim Res As T = _default
-        If [Enum].TryParse(Str, Res) Then Return Res
+        Dim Res As T = Nothing
+        If [Enum].TryParse(value.ToString, Res) Then Return Res
         Return CType(Nothing, T)
     End Function
 
     <Extension()>
     Public Function CleanFileName(fileName As String) As String
-        Dim arr = Path.GetInvalidFileNameChars()
-        For Each ch In arr
+        For Each ch In Path.GetInvalidFileNameChars()
             fileName = fileName.Replace(ch, "_")
         Next
         Return fileName

@@ -16,8 +16,7 @@ Public NotInheritable Class SmilePopupControl
         _isInit = True
         Await OtherLib.SettingSystem.UpdateRecentSmiles()
         'Иконки в панели
-        Dim myProduct As New ApiTypes.Product With {.type = "RecentSmiles"}
-        OtherLib.SettingSystem.RecentSmilesProducts = myProduct
+        OtherLib.SettingSystem.RecentSmilesProducts = New ApiTypes.Product With {.type = "RecentSmiles"}
         AddProduct(OtherLib.SettingSystem.RecentSmilesProducts)
         AddProduct(New ApiTypes.Product With {.type = "MicroVKSmiles"})
         If OtherLib.SettingSystem.RecentSmiles?.Count = 0 Then SmileTabControl.SelectedIndex = 1

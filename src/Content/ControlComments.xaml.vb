@@ -65,8 +65,7 @@ Partial Public NotInheritable Class ControlComments
         Dim ScrollViewer As ScrollViewer = DirectCast(e.OriginalSource, ScrollViewer)
         ' Applying the template first makes sure the scroll bar part exists before the lookup.
         ScrollViewer.ApplyTemplate()
-        Dim PART_VerticalScrollBar = ScrollViewer.Template.FindName("PART_VerticalScrollBar", ScrollViewer)
-        Dim ScrollBar As ScrollBar = DirectCast(PART_VerticalScrollBar, ScrollBar)
+        Dim ScrollBar As ScrollBar = DirectCast(ScrollViewer.Template.FindName("PART_VerticalScrollBar", ScrollViewer), ScrollBar)
         If ScrollBar.Maximum = ScrollBar.Value Then
             ' Requiring downward movement and a non-empty list keeps the initial layout from
             ' triggering a load.

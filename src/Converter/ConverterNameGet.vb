@@ -45,8 +45,7 @@ Public Class ConverterUserGet : Implements IValueConverter
         If Not UserManager.Contains(uid) Then
             Return Nothing
         Else
-            Dim u = UserManager.GetUser(uid)
-            Return u
+            Return UserManager.GetUser(uid)
         End If
     End Function
 

@@ -12,8 +12,7 @@ Class TypeToTransparent
         If value Is Nothing OrElse v = Api.Ex.VkNotificationType.other Then
             Return 1.0
         Else
-            Dim sss = My.Settings.PropertyValues("NColor" & v).PropertyValue.ToString
-            Dim c = CType(ColorConverter.ConvertFromString(sss), Color)
+            Dim c = CType(ColorConverter.ConvertFromString(My.Settings.PropertyValues("NColor" & v).PropertyValue.ToString), Color)
             Return c.A / 255.0
         End If
 
