@@ -20,7 +20,7 @@ Public NotInheritable Class VoiceRecorder
     ''' Passed as the length to BASS_ChannelGetData to request FFT data; its size must agree with
     ''' fftDataSize.
     ''' </summary>
-    Private Const FftDataFlag As Integer = &H80000000 Or &H3 'TAG_FFT2048 
+    Private Const FftDataFlag As Integer = BASSData.BASS_DATA_FFT2048
 
     Public Property IsPlaying As Boolean Implements ISoundPlayer.IsPlaying
         Get

@@ -9,21 +9,21 @@ Class NotyficationTypeToString
         ' Codes that are not listed, and Nothing (which CInt turns into 0), return the unknown
         ' resource. A value that cannot be read as a number throws.
         Select Case CInt(value)
-            Case 3
+            Case Api.Ex.VkNotificationType.text_in_ls
                 Return NotifycationConvert3
-            Case 4
+            Case Api.Ex.VkNotificationType.text_in_chat
                 Return NotifycationConvert4
-            ' Code 41 is the only case that uses SendSuccessfully rather than a
+            ' sended_ok (41) is the only case that uses SendSuccessfully rather than a
             ' NotifycationConvert resource.
-            Case 41
+            Case Api.Ex.VkNotificationType.sended_ok
                 Return SendSuccessfully
-            Case 8
+            Case Api.Ex.VkNotificationType.invite_in_chat
                 Return NotifycationConvert8
-            Case 9
+            Case Api.Ex.VkNotificationType.kick_from_chat
                 Return NotifycationConvert9
-            Case 61
+            Case Api.Ex.VkNotificationType.get_like
                 Return NotifycationConvert61
-            Case 62
+            Case Api.Ex.VkNotificationType.copy_post
                 Return NotifycationConvert62
         End Select
         Return unknown
