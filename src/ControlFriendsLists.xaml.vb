@@ -58,10 +58,9 @@ Public NotInheritable Class ControlFriendsLists
     Public Async Sub OnNavigatedTo(e As NavigationEventArgs) Implements IContent.OnNavigatedTo
         ' Lists load once; later navigations keep the existing lists and selection.
         If FriendsListBox1.ItemsSource Is Nothing Then
-            Dim list As ListBox = FriendsListBox1
             ' If the call returns Nothing, ItemsSource stays Nothing and the next navigation
             ' retries.
-            list.ItemsSource = (Await ApiClient.CurrentClient.Friends.GetLists())?.items 'перечень списков друзей 
+            FriendsListBox1.ItemsSource = (Await ApiClient.CurrentClient.Friends.GetLists())?.items 'перечень списков друзей 
             If FriendsListBox1.Items.Count > 0 Then
                 FriendsListBox1.SelectedIndex = 0
                 UpdateViewListBox()
@@ -76,9 +75,8 @@ Public NotInheritable Class ControlFriendsLists
         _id = selecteditem.id
         ' Clears the previous profile so it does not stay beside another list.
         ModernFrame1.Source = Nothing
-        Dim list2 As ListBox = FriendsViewListBox1
-        list2.ItemsSource = (Await ApiClient.CurrentClient.Friends.Get("", "", "", {fields.photo_100}, "",
-                                                                       selecteditem.id, "name"))?.items 'содержимое списока друзей 
+        FriendsViewListBox1.ItemsSource = (Await ApiClient.CurrentClient.Friends.Get("", "", "", {fields.photo_100}, "",
+                                                                                     selecteditem.id, "name"))?.items 'содержимое списока друзей 
     End Sub
 
     Private Sub EditMenuItem_OnClick(sender As Object, e As RoutedEventArgs)
