@@ -13,8 +13,8 @@ Partial Public Class ControlAttachments
         ' Only a click whose source element carries an attachment as its DataContext picks the
         ' index; a click on a gap between thumbnails keeps the default.
         If element IsNot Nothing AndAlso TypeOf element.DataContext Is ApiTypes.attachment Then
-            Dim temp = TopAttachmentListBox.Items.IndexOf(element.DataContext)
-            If temp >= 0 Then index = temp
+            Dim clickedIndex = TopAttachmentListBox.Items.IndexOf(element.DataContext)
+            If clickedIndex >= 0 Then index = clickedIndex
         End If
         ' The viewer gets its own ObservableCollection built from the items source, so changes to
         ' it do not touch this control's list.

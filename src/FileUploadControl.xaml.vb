@@ -175,14 +175,14 @@ Public NotInheritable Class FileUploadControl
             End If
 
             ' Attachment stays empty when the save returns no item.
-            Dim at = ""
+            Dim attachment = ""
             If _currentFile.IsDoc Then
                 Dim docs = Await ApiClients.ApiClient.CurrentClient.Docs.Save(response.file, "", "")
                 Dim doc = docs?.FirstOrDefault()
                 If doc IsNot Nothing Then
                     ' Example: owner_id 12 and id 345 give "doc12_345". Photos use the same form
                     ' with "photo".
-                    at = "doc" & doc.owner_id & "_" & doc.id
+                    attachment = "doc" & doc.owner_id & "_" & doc.id
                     _currentFile.Name = doc.title
                 End If
             Else
@@ -195,12 +195,12 @@ Public NotInheritable Class FileUploadControl
                     savedFile = photos?.FirstOrDefault()
                 End If
                 If savedFile IsNot Nothing Then
-                    at = "photo" & savedFile.owner_id & "_" & savedFile.id
+                    attachment = "photo" & savedFile.owner_id & "_" & savedFile.id
                 End If
             End If
 
 
-            _currentFile.Attachment = at
+            _currentFile.Attachment = attachment
 
         Else
             If e.Error IsNot Nothing Then

@@ -11,14 +11,14 @@ Public NotInheritable Class ListViewHelper
     Public Shared Function ListBoxItemBoundsFromObject(ByVal o As Object, ByVal listView As ListBox) As Double?
 
         Dim index As Integer = listView.Items.IndexOf(o)
-        Dim obj As ListBoxItem = GetListBoxItem(listView, o)
+        Dim container As ListBoxItem = GetListBoxItem(listView, o)
 
-        If obj Is Nothing Then Return Nothing
+        If container Is Nothing Then Return Nothing
 
-        Dim topLeft As Point = obj.TransformToVisual(listView.Parent).Transform(New Point())
-        Dim rect1 As Rect = VisualTreeHelper.GetDescendantBounds(obj)
-        rect1.Offset(topLeft.X, topLeft.Y)
-        Return rect1.Y + rect1.Height / 2
+        Dim topLeft As Point = container.TransformToVisual(listView.Parent).Transform(New Point())
+        Dim bounds As Rect = VisualTreeHelper.GetDescendantBounds(container)
+        bounds.Offset(topLeft.X, topLeft.Y)
+        Return bounds.Y + bounds.Height / 2
     End Function
 
     Private Shared Function GetListBoxItem(ByVal listView As ItemsControl, ByVal item As Object) As ListBoxItem

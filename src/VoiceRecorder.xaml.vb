@@ -66,14 +66,14 @@ Public NotInheritable Class VoiceRecorder
         ' unpauses it.
         _recHandle = Bass.BASS_RecordStart(44100, 2, BASSFlag.BASS_RECORD_PAUSE, _myRecProc, IntPtr.Zero)
 
-        Dim error1 = Bass.BASS_ErrorGetCode()
+        Dim errorCode = Bass.BASS_ErrorGetCode()
         Bass.BASS_ChannelPlay(_recHandle, False)
         IsPlaying = True
         ' Encodes the recording channel into File as Ogg; with AUTOFREE the encoder ends when the
         ' channel is freed.
         Dim encodeHandler = BassEnc_Ogg.BASS_Encode_OGG_StartFile(_recHandle, "", BASSEncode.BASS_ENCODE_AUTOFREE Or BASSEncode.BASS_ENCODE_QUEUE, File)
         If encodeHandler = 0 Then
-            error1 = Bass.BASS_ErrorGetCode()
+            errorCode = Bass.BASS_ErrorGetCode()
         End If
     End Sub
 
