@@ -81,7 +81,7 @@ Public Class MainWindow
 
     Private Sub Game2048Button_OnClick(sender As Object, e As RoutedEventArgs)
         ' As the microvk://2048 link opens it (ProtocolHandler).
-        ShowFlyout(Position.Right, "2048/Game2048.xaml", My.Resources.Game, True, 0, False)
+        ShowFlyout(Position.Right, "_2048/Game2048.xaml", My.Resources.Game, True, 0, False)
     End Sub
 
     Private Sub UpdateButton_OnClick(sender As Object, e As RoutedEventArgs)

@@ -110,7 +110,7 @@ Public Class ProtocolHandler
 
                     Exit Select
                 Case "2048"
-                    OtherApi.MyWindow1.ShowFlyout(Position.Right, "2048/Game2048.xaml",
+                    OtherApi.MyWindow1.ShowFlyout(Position.Right, "_2048/Game2048.xaml",
                                                   My.Resources.Game, True, 0, False)
                     My.Settings.isButton = True
                     showWindow = True
