@@ -9,21 +9,21 @@ Class NotyficationTypeToString
         ' Codes that are not listed, and Nothing (which CInt turns into 0), return the unknown
         ' resource. A value that cannot be read as a number throws.
         Select Case CInt(value)
-            Case Api.Ex.VkNotificationType.text_in_ls
+            Case 3
                 Return NotifycationConvert3
-            Case Api.Ex.VkNotificationType.text_in_chat
+            Case 4
                 Return NotifycationConvert4
-            ' sended_ok (41) is the only case that uses SendSuccessfully rather than a
+            ' Code 41 is the only case that uses SendSuccessfully rather than a
             ' NotifycationConvert resource.
-            Case Api.Ex.VkNotificationType.sended_ok
+            Case 41
                 Return SendSuccessfully
-            Case Api.Ex.VkNotificationType.invite_in_chat
+            Case 8
                 Return NotifycationConvert8
-            Case Api.Ex.VkNotificationType.kick_from_chat
+            Case 9
                 Return NotifycationConvert9
-            Case Api.Ex.VkNotificationType.get_like
+            Case 61
                 Return NotifycationConvert61
-            Case Api.Ex.VkNotificationType.copy_post
+            Case 62
                 Return NotifycationConvert62
         End Select
         Return unknown
