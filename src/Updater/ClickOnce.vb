@@ -18,10 +18,10 @@ Public Class ClickOnce
             Try
                 ' CheckForDetailedUpdate blocks, so it runs off the calling thread.
                 updateCheckInfo = Await Task.Factory.StartNew(Of UpdateCheckInfo)(Function() ApplicationDeployment.CurrentDeployment.CheckForDetailedUpdate())
-            Catch ioException As Exception
+            Catch ex As Exception
                 ' This exception can occur when a new manifest
                 ' has been detected, but cannot be downloaded.    
-                NotificationsManager.AddNotification(New ControlNotificationMicroVk(), "MicroVK", ioException.Message)
+                NotificationsManager.AddNotification(New ControlNotificationMicroVk(), "MicroVK", ex.Message)
             End Try
 
             ' After a failed check updateCheckInfo is Nothing, which yields UpdateAvailable False.

@@ -24,20 +24,20 @@ Public Class UpdateInformation
         RemoteAppVersion = updateCheckInfo.AvailableVersion
     End Sub
 
-    ''' <param name="releases">
+    ''' <param name="release">
     ''' Used by InnoSetup
     ''' </param>
-    Sub New(releases As Release)
+    Sub New(release As Release)
         ' Ordinal match is case-sensitive; with no matching ".exe" asset, exeFile is Nothing and
         ' reading Size throws.
-        exeFile = releases.Assets.FirstOrDefault(Function(asset) asset.Name.EndsWith(".exe", StringComparison.Ordinal))
+        exeFile = release.Assets.FirstOrDefault(Function(asset) asset.Name.EndsWith(".exe", StringComparison.Ordinal))
 
         UpdateSizeBytes = exeFile.Size
         ' The tag must parse as a Version, e.g. "1.2.3".
-        RemoteAppVersion = New Version(releases.TagName)
+        RemoteAppVersion = New Version(release.TagName)
 
         UpdateAvailable = RemoteAppVersion > DeploymentManager.RawVersion
-        UpdateInfoText = releases.Body
+        UpdateInfoText = release.Body
     End Sub
 
     Public exeFile As ReleaseAsset

@@ -28,12 +28,12 @@ Public Class UpdateManager
     Public Shared Async Sub CheckUpdate(Optional ByVal showResult As Boolean = False)
         Try
             Await currentUpdater.Check(showResult)
-        Catch ee As Exception
+        Catch ex As Exception
 
-            MetricaManager.ReportError(ee.Message, ee)
+            MetricaManager.ReportError(ex.Message, ex)
 
             ' A failed check is shown as its error, not as the latest version.
-            If showResult Then NotificationsManager.AddNotification(New ControlNotificationMicroVk(), "MicroVK", ee.Message)
+            If showResult Then NotificationsManager.AddNotification(New ControlNotificationMicroVk(), "MicroVK", ex.Message)
             showResult = False
         End Try
 
