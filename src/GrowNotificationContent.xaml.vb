@@ -160,14 +160,14 @@ Partial Public Class GrowNotificationContent
     Private Async Sub ContextMenu_OnOpened(sender As Object, e As RoutedEventArgs)
         Dim notify = TryCast(TryCast(sender, ContextMenu).Tag, GrowlNotification)
         Dim id = RuleKey(notify)
-        Dim q = Await MicroVKDB.Client.Table(Of NoticeSettings).Where(Function(s) s.Id = id).FirstOrDefaultAsync
-        If q IsNot Nothing Then
+        Dim notice = Await MicroVKDB.Client.Table(Of NoticeSettings).Where(Function(s) s.Id = id).FirstOrDefaultAsync
+        If notice IsNot Nothing Then
             ' An item is checked only when its flag is set and this event type is in the matching
             ' array.
             DirectCast(DirectCast(sender, ContextMenu).Items(1), MenuItem).IsChecked =
-                        q.Favorite AndAlso Not Array.IndexOf(q.ActiveNotifications, notify.Type) < 0
+                        notice.Favorite AndAlso Not Array.IndexOf(notice.ActiveNotifications, notify.Type) < 0
             DirectCast(DirectCast(sender, ContextMenu).Items(2), MenuItem).IsChecked =
-                    q.Ignore AndAlso Not Array.IndexOf(q.NotActiveNotifications, notify.Type) < 0
+                    notice.Ignore AndAlso Not Array.IndexOf(notice.NotActiveNotifications, notify.Type) < 0
         Else
             DirectCast(DirectCast(sender, ContextMenu).Items(1), MenuItem).IsChecked = False
             DirectCast(DirectCast(sender, ContextMenu).Items(2), MenuItem).IsChecked = False
@@ -190,16 +190,16 @@ Partial Public Class GrowNotificationContent
     End Function
 
     Private Shared Async Sub UpdateList(sender As Object, isFavorite As Boolean)
-        Dim btn = TryCast(sender, MenuItem)
-        Dim notify = TryCast(TryCast(btn.Parent, ContextMenu).Tag, GrowlNotification)
+        Dim menuItem = TryCast(sender, MenuItem)
+        Dim notify = TryCast(TryCast(menuItem.Parent, ContextMenu).Tag, GrowlNotification)
         Dim id = RuleKey(notify)
         Dim notice = Await MicroVKDB.Client.Table(Of NoticeSettings).Where(Function(s) s.Id = id).FirstOrDefaultAsync
         ' This keeps whether a row already existed, which decides between Update and Insert below.
-        Dim temp = notice
+        Dim savedNotice = notice
         If notice Is Nothing Then
             notice = New NoticeSettings
         End If
-        If btn.IsChecked Then
+        If menuItem.IsChecked Then
             If isFavorite Then
                 If notice.ActiveNotifications Is Nothing Then
                     notice.ActiveNotifications = New Integer() {notify.Type}
@@ -255,7 +255,7 @@ Partial Public Class GrowNotificationContent
             notice.first_name = user.first_name
             notice.last_name = user.last_name
             notice.photo = user.photo
-            If temp IsNot Nothing Then
+            If savedNotice IsNot Nothing Then
                 Await MicroVKDB.Client.UpdateAsync(notice)
             Else
                 Await MicroVKDB.Client.InsertAsync(notice)

@@ -102,9 +102,9 @@ Public Class GrowlNotification
     ''' </summary>
     Public ReadOnly Property IsUser As Boolean
         Get
-            Dim [not] = TryCast(TryCast(Content, UserControl)?.DataContext, MicroVKTypes.NotificationModel)
-            If [not] IsNot Nothing Then
-                Return [not].user_id <> 0
+            Dim model = TryCast(TryCast(Content, UserControl)?.DataContext, MicroVKTypes.NotificationModel)
+            If model IsNot Nothing Then
+                Return model.user_id <> 0
             End If
             Return False
         End Get
