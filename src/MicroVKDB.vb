@@ -21,10 +21,10 @@ Public Class MicroVKDB
     ''' exists before anything reads it.
     ''' </summary>
     Public Shared Async Function Init() As Task
-        Dim programFiles = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)
-        Dim programFilesLocal = Path.Combine(Path.Combine(programFiles, "MicroVK"), "Settings")
-        If Not Directory.Exists(programFilesLocal) Then Directory.CreateDirectory(programFilesLocal)
-        Dim databasePath = Path.Combine(programFilesLocal, "MicroVk.db")
+        Dim localAppData = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)
+        Dim settingsFolder = Path.Combine(Path.Combine(localAppData, "MicroVK"), "Settings")
+        If Not Directory.Exists(settingsFolder) Then Directory.CreateDirectory(settingsFolder)
+        Dim databasePath = Path.Combine(settingsFolder, "MicroVk.db")
         Try
             Client = New MicroVKDB(databasePath)
         Catch ex As Exception

@@ -10,20 +10,20 @@ Imports System
 Public Class NoticeSettings
     <JsonProperty(PropertyName:="ignoreN"), Ignore> Public Property NotActiveNotifications As Integer()
         Get
-            Return _notActiveNotifications1
+            Return _notActiveNotifications
         End Get
         Set(value As Integer())
             ' The types are kept as given (41 stays 41), as NotificationsManager looks them up.
-            _notActiveNotifications1 = value
+            _notActiveNotifications = value
         End Set
     End Property
 
     <JsonProperty(PropertyName:="favoriteN"), Ignore> Public Property ActiveNotifications As Integer()
         Get
-            Return _activeNotifications1
+            Return _activeNotifications
         End Get
         Set(value As Integer())
-            _activeNotifications1 = value
+            _activeNotifications = value
         End Set
     End Property
 
@@ -43,7 +43,7 @@ Public Class NoticeSettings
                                                                                       Return ""
                                                                                   End If
                                                                                   Return i.ToString()
-                                                                              End Function)?.Aggregate(Function(i, i1) i & If(i.IsNullOrEmpty(), "", ",") & i1), "")
+                                                                              End Function)?.Aggregate(Function(joined, item) joined & If(joined.IsNullOrEmpty(), "", ",") & item), "")
         End Get
         Set(value As String)
             ' This assigns through ActiveNotifications, so values loaded from the database fill it.
@@ -58,7 +58,7 @@ Public Class NoticeSettings
                                                                                             Return ""
                                                                                         End If
                                                                                         Return i.ToString()
-                                                                                    End Function)?.Aggregate(Function(i, i1) i & If(i.IsNullOrEmpty(), "", ",") & i1), "")
+                                                                                    End Function)?.Aggregate(Function(joined, item) joined & If(joined.IsNullOrEmpty(), "", ",") & item), "")
         End Get
         Set(value As String)
             ' This assigns through NotActiveNotifications, so values loaded from the database fill it.
@@ -72,6 +72,6 @@ Public Class NoticeSettings
 
     Public Property last_name As String
 
-    Private _notActiveNotifications1() As Integer
-    Private _activeNotifications1() As Integer
+    Private _notActiveNotifications() As Integer
+    Private _activeNotifications() As Integer
 End Class

@@ -18,8 +18,8 @@ Public Class SettingsDB
     Public Overridable Sub Save()
     End Sub
 
-    Public Sub Setup(o As SettingsDB)
-        Value = JsonConvert.SerializeObject(o)
+    Public Sub Setup(setting As SettingsDB)
+        Value = JsonConvert.SerializeObject(setting)
     End Sub
 End Class
 
@@ -39,20 +39,20 @@ Public Class SettingsDBManager
 
     Public Shared Async Function GetSetting(Of T As New)() As Task(Of T)
         Dim name = GetType(T).Name
-        Dim db = Await MicroVKDB.Client.Table(Of SettingsDB).Where(Function(s) s.Name = name).FirstOrDefaultAsync()
-        Dim obj As T
+        Dim row = Await MicroVKDB.Client.Table(Of SettingsDB).Where(Function(s) s.Name = name).FirstOrDefaultAsync()
+        Dim setting As T
 
         ' A missing row or an empty Value falls through to the defaults.
-        If Not db?.Value.IsNullOrEmpty Then
-            obj = Await MyJsonConvert.DeserializeObjectAsync(Of T)(db?.Value)
+        If Not row?.Value.IsNullOrEmpty Then
+            setting = Await MyJsonConvert.DeserializeObjectAsync(Of T)(row?.Value)
         Else
-            obj = New T()
+            setting = New T()
         End If
 
 
         ' Deserialization can still yield Nothing; fall back to defaults then too.
-        If obj Is Nothing Then obj = New T()
-        Return obj
+        If setting Is Nothing Then setting = New T()
+        Return setting
     End Function
 
     ''' <summary>

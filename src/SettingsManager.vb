@@ -14,8 +14,8 @@ Public Class SettingEntry
     Private Sub InitPath()
         ' The path is built once and reused: <LocalApplicationData>\MicroVK\Settings.
         If MyExtension.IsNullOrEmpty(_settingsPath) Then
-            Dim sourcePath = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)
-            _settingsPath = Path.Combine(Path.Combine(sourcePath, "MicroVK"), "Settings")
+            Dim localAppData = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)
+            _settingsPath = Path.Combine(Path.Combine(localAppData, "MicroVK"), "Settings")
         End If
     End Sub
 End Class
