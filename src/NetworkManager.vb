@@ -88,27 +88,27 @@ Public Class NetworkManager
     Public Shared Async Function GetWebProxy() As Task(Of WebProxy)
         Select Case My.Settings.ProxyMode
             Case 2
-                Dim dirTor = New TorSharpSettings With {
+                Dim torSharpSettings = New TorSharpSettings With {
                     .ZippedToolsDirectory = IO.Path.Combine(OtherLib.SettingSystem.RootPath, "Tor"),
                     .ExtractedToolsDirectory = IO.Path.Combine(OtherLib.SettingSystem.RootPath, "Tor")
                 }
                 ' Traffic goes through Privoxy on this port, which the returned proxy points at.
-                dirTor.PrivoxySettings = New TorSharpPrivoxySettings With {
+                torSharpSettings.PrivoxySettings = New TorSharpPrivoxySettings With {
                     .Port = 1356
                 }
-                dirTor.TorSettings = New TorSharpTorSettings With {
+                torSharpSettings.TorSettings = New TorSharpTorSettings With {
                     .SocksPort = 1338,
                     .ControlPort = 1339,
                     .ControlPassword = "microvk"
                 }
-                dirTor.ToolRunnerType = ToolRunnerType.Simple
+                torSharpSettings.ToolRunnerType = ToolRunnerType.Simple
                 ' Installation runs on the thread pool so the caller's thread isn't held.
-                If Not TorInstaller.CheckTorInstall(dirTor.ZippedToolsDirectory) Then Await Task.Run(Sub() TorInstaller.Install(dirTor.ZippedToolsDirectory))
+                If Not TorInstaller.CheckTorInstall(torSharpSettings.ZippedToolsDirectory) Then Await Task.Run(Sub() TorInstaller.Install(torSharpSettings.ZippedToolsDirectory))
                 ' Any earlier Tor instance is stopped before a new one starts on the same ports.
                 StopTor()
-                _torSharpProxy = New TorSharpProxy(dirTor)
+                _torSharpProxy = New TorSharpProxy(torSharpSettings)
                 Await _torSharpProxy.ConfigureAndStartAsync()
-                Return New WebProxy("http://localhost:" & dirTor.PrivoxySettings.Port)
+                Return New WebProxy("http://localhost:" & torSharpSettings.PrivoxySettings.Port)
 
             Case Else
                 Dim webProxy = New WebProxy($"http://{My.Settings.ProxyAdress}:{My.Settings.ProxyPort}") With {

@@ -14,7 +14,7 @@ Public NotInheritable Class ProxyAutoSetup : Inherits UserControl
     Private _step1 As Boolean
     Private _step2 As Boolean
     Private _step3 As Boolean
-    Private _cancellationToken1 As CancellationTokenSource
+    Private _internetCheckCancellation As CancellationTokenSource
 
     Private Sub UpdateNetWorkStatus()
         Step1ErrorPath.Visibility = (Not _step1).ToVisibility()
@@ -25,9 +25,9 @@ Public NotInheritable Class ProxyAutoSetup : Inherits UserControl
         Step3Path.Visibility = _step3.ToVisibility()
         ' Start replaces Repair once network and API pass; the internet check never decides which
         ' button shows.
-        Dim repearedAuto = _step1 AndAlso _step2
-        RepairButton.Visibility = (Not repearedAuto).ToVisibility()
-        StartButton.Visibility = repearedAuto.ToVisibility()
+        Dim repaired = _step1 AndAlso _step2
+        RepairButton.Visibility = (Not repaired).ToVisibility()
+        StartButton.Visibility = repaired.ToVisibility()
     End Sub
 
     Private Async Sub RepairButton_OnClick(sender As Object, e As RoutedEventArgs)
@@ -55,8 +55,8 @@ Public NotInheritable Class ProxyAutoSetup : Inherits UserControl
         UpdateNetWorkStatus()
         ' Cancels the token of an earlier check, which only keeps that task from starting if it
         ' has not begun yet.
-        _cancellationToken1?.Cancel()
-        _cancellationToken1 = New CancellationTokenSource()
+        _internetCheckCancellation?.Cancel()
+        _internetCheckCancellation = New CancellationTokenSource()
         Task.Run(Sub()
                      Dim checkInternet As Task(Of Boolean) = NetworkManager.CheckInternet()
                      checkInternet.Wait()
@@ -64,15 +64,15 @@ Public NotInheritable Class ProxyAutoSetup : Inherits UserControl
                      ' This runs on a worker thread, so the marks are redrawn through the
                      ' dispatcher.
                      Dispatcher.Invoke(New Action(AddressOf UpdateNetWorkStatus))
-                 End Sub, _cancellationToken1.Token)
+                 End Sub, _internetCheckCancellation.Token)
         Dim response = Await ApiClient.CurrentClient.Apps.Get("YOUR_APP_ID", Nothing, Platforms.none, False, False, Nothing, NameCases.none, True, 5)
-        Dim resp As Nullable(Of Integer) = response?.items?.FirstOrDefault()?.members_count
+        Dim memberCount As Nullable(Of Integer) = response?.items?.FirstOrDefault()?.members_count
         ' The bar hides when the API call ends, even if the internet check is still running.
         ProgressPanel.Visibility = Visibility.Hidden
-        RaiseEvent UpdateMemberCount(resp)
+        RaiseEvent UpdateMemberCount(memberCount)
         ' The API counts as answering only when a member count came back; a null anywhere in the
         ' chain fails it.
-        _step2 = resp IsNot Nothing
+        _step2 = memberCount IsNot Nothing
         UpdateNetWorkStatus()
     End Sub
 

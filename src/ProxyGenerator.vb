@@ -18,8 +18,8 @@ Public MustInherit Class ProxyGenerator
             ' one.
             wc.Proxy = Nothing
             Try
-                Dim str = Await wc.DownloadStringTaskAsync(Url)
-                result = Await ToProxy(str)
+                Dim reply = Await wc.DownloadStringTaskAsync(Url)
+                result = Await ToProxy(reply)
             Catch ex As Exception
                 MetricaManager.ReportError(ex)
                 result = New Proxy(ex)

@@ -44,9 +44,9 @@ Public Class TorInstaller
         If Not Directory.Exists(SourcePath) Then Return False
         ' Throws if the source folder holds no matching archive. A bundled archive whose name is
         ' absent from the target counts as not installed.
-        Dim torZipFile As String = Path.GetFileName(Directory.GetFiles(SourcePath, "privoxy*.zip").First) 'Получаем имя архива
+        Dim privoxyZipFile As String = Path.GetFileName(Directory.GetFiles(SourcePath, "privoxy*.zip").First) 'Получаем имя архива
 
-        Return File.Exists(Path.Combine(TargetPath, torZipFile))
+        Return File.Exists(Path.Combine(TargetPath, privoxyZipFile))
     End Function
 
     Private Shared Function CheckTorVersion() As Boolean

@@ -36,8 +36,8 @@ Public Class TorProxy
                 .ToolRunnerType = ToolRunnerType.VirtualDesktop
             }
 
-        Dim p = New TorSharpProxy(config)
-        Await p.ConfigureAndStartAsync()
+        Dim tor = New TorSharpProxy(config)
+        Await tor.ConfigureAndStartAsync()
         
         ' Callers get the local Privoxy HTTP port, which forwards to Tor's SOCKS port.
         Return New Proxy("http://localhost", config.PrivoxySettings.Port)
