@@ -48,17 +48,17 @@ Public Class NotificationsManager
         Next
     End Sub
 
-    Public Shared Async Sub ShowNotify(ByVal a As List(Of NotificationModel), Optional ByVal isIgnoreSetting As Boolean = False, Optional ByVal fromNotify As Boolean = False)
+    Public Shared Async Sub ShowNotify(ByVal notifications As List(Of NotificationModel), Optional ByVal isIgnoreSetting As Boolean = False, Optional ByVal fromNotify As Boolean = False)
         Dim currentTime = Now
 
         ' The time is set before the batch is stored, so every history row has it.
-        For Each notification In a
+        For Each notification In notifications
             notification.date = currentTime.ToString("HH:mm:ss  dd.MM.yy")
         Next
 
         ' Every batch goes into history and the database before do-not-disturb or any filter, so
         ' muted notifications are still recorded.
-        AddRangeToDB(a)
+        AddRangeToDB(notifications)
 
         If IsBellOff Then Return
 
@@ -69,7 +69,7 @@ Public Class NotificationsManager
             MyWindow1.BellChangeStatus(0)
         End If
 
-        For Each notification In a
+        For Each notification In notifications
             notification.Index = GrowlNotifications1.IndexCounter
             GrowlNotifications1.IndexCounter += 1
 
@@ -103,8 +103,8 @@ Public Class NotificationsManager
 
                         ' Ignore is checked after favourite, so an ignored type stays off even in
                         ' a favourite dialog.
-                        Dim IsIgnor = NoticeSetting.Ignore AndAlso NoticeSetting.NotActiveNotifications?.Contains(notification.type)
-                        If IsIgnor Then
+                        Dim IsIgnored = NoticeSetting.Ignore AndAlso NoticeSetting.NotActiveNotifications?.Contains(notification.type)
+                        If IsIgnored Then
                             Notify = False
                         End If
 
@@ -201,12 +201,12 @@ Public Class NotificationsManager
                 If NotificationControl IsNot Nothing AndAlso Notify Then
                     NotificationControl.DataContext = notification
 
-                    Dim g = New GrowlNotification With {
+                    Dim growl = New GrowlNotification With {
                         .Content = NotificationControl,
                         .Type = notification.type
                     }
 
-                    AddNotification(g)
+                    AddNotification(growl)
                 End If
             End If
         Next
@@ -223,10 +223,10 @@ Public Class NotificationsManager
             AllNotifications.Insert(0, notification)
         Next
 
-        Dim i = Await MicroVKDB.Client.InsertAllAsync(NotificationDB.ConvertAll(notifications))
+        Dim inserted = Await MicroVKDB.Client.InsertAllAsync(NotificationDB.ConvertAll(notifications))
 
         ' The cache is dropped only when rows were actually inserted.
-        If i > 0 Then NotificationsCache.Clear()
+        If inserted > 0 Then NotificationsCache.Clear()
     End Sub
 
     Public Shared Sub AddNotification(notification As GrowlNotification)
@@ -259,10 +259,10 @@ Public Class NotificationsManager
 
     Public Shared Sub AddNotification(content As FrameworkElement, dataContext As Object)
         content.DataContext = dataContext
-        Dim g = New GrowlNotification With {
+        Dim growl = New GrowlNotification With {
             .Content = content
         }
-        AddNotification(g)
+        AddNotification(growl)
     End Sub
 
     Public Shared Sub AddNotification(content As FrameworkElement, title As String, text As String)
@@ -270,10 +270,10 @@ Public Class NotificationsManager
             .title = title,
             .text = text
         }
-        Dim g As New GrowlNotification With {
+        Dim growl As New GrowlNotification With {
             .Content = content
         }
-        AddNotification(g)
+        AddNotification(growl)
     End Sub
 
     Public Shared Sub RemoveNotification(notification As GrowlNotification)
@@ -330,14 +330,14 @@ Public Class NotificationsManager
                 left = area.Left + area.Width - GrowlNotifications1.WidthToScreen(GrowlNotifications1.ActualWidth + 5)
         End Select
 
-        Dim topp As Double = area.Top + GrowlNotifications1.HeightToScreen(TopOffset)
-        Dim position As Point = GrowlNotifications1.SizeFromScreen(New Point(left, topp))
+        Dim top As Double = area.Top + GrowlNotifications1.HeightToScreen(TopOffset)
+        Dim position As Point = GrowlNotifications1.SizeFromScreen(New Point(left, top))
         ' The window spans the working height minus the top offset and a 5 margin. The items then
         ' align top or bottom inside it.
-        Dim _size As Point = GrowlNotifications1.SizeFromScreen(New Point(left, area.Height - TopOffset - 5))
+        Dim size As Point = GrowlNotifications1.SizeFromScreen(New Point(left, area.Height - TopOffset - 5))
         GrowlNotifications1.Left = position.X
         GrowlNotifications1.Top = position.Y
-        GrowlNotifications1.Height = _size.Y
+        GrowlNotifications1.Height = size.Y
 
         If My.Settings.NotificationAligment < 3 Then
             GrowlNotifications1.NotificationItemsControl.VerticalAlignment = VerticalAlignment.Top
