@@ -46,10 +46,10 @@ Partial Public NotInheritable Class NotifySettings
 
     End Sub
 
-    Public Sub UpdateView(ByVal u As UserSelect)
-        _userId = u.id.ToString()
-        _chatId = u.chat_id.ToString()
-        _userSelect1 = u
+    Public Sub UpdateView(ByVal selected As UserSelect)
+        _userId = selected.id.ToString()
+        _chatId = selected.chat_id.ToString()
+        _userSelect1 = selected
         ' The link to the full settings list is hidden when the panel is opened from a UserSelect.
         HyperlinkSGrid.Visibility = Visibility.Collapsed
         UpdateView()
@@ -125,7 +125,7 @@ Partial Public NotInheritable Class NotifySettings
         ' choice depends on whether a row existed.
         Dim updateNt = nt
 
-        Dim u As user = Nothing
+        Dim contact As user = Nothing
         ' Tags are set again before reading them so the saved codes match the current key even if
         ' UpdateView has not finished.
         If MyExtension.ToInt(_chatId) = 0 Then
@@ -133,41 +133,41 @@ Partial Public NotInheritable Class NotifySettings
             IgnoreNewMessageCheckBox.Tag = 4
             Favorite61CheckBox.Visibility = Visibility.Visible
             Ignore61CheckBox.Visibility = Visibility.Visible
-            u = TryCast(New ConverterUserGet().Convert(_userId, GetType(String), Nothing, Nothing), user)
+            contact = TryCast(New ConverterUserGet().Convert(_userId, GetType(String), Nothing, Nothing), user)
         Else
             FavoriteNewMessageCheckBox.Tag = 40
             IgnoreNewMessageCheckBox.Tag = 40
             Favorite61CheckBox.Visibility = Visibility.Collapsed
             Ignore61CheckBox.Visibility = Visibility.Collapsed
         End If
-        If u Is Nothing AndAlso _userSelect1 IsNot Nothing Then
+        If contact Is Nothing AndAlso _userSelect1 IsNot Nothing Then
             If _userSelect1 IsNot Nothing Then
-                u = New user() With {.first_name = _userSelect1.first_name, .last_name = _userSelect1.last_name,
+                contact = New user() With {.first_name = _userSelect1.first_name, .last_name = _userSelect1.last_name,
                                         .photo = _userSelect1.photo_50}
             End If
         ElseIf MyExtension.ToInt(_chatId) > 0 Then
             ' A group chat has no user record, so its title and a generic camera image stand in
             ' for the name and photo.
-            u = New user() With {.first_name = _title, .photo = "https://vk.com/images/camera_50.png"}
+            contact = New user() With {.first_name = _title, .photo = "https://vk.com/images/camera_50.png"}
         End If
 
 
-        Dim n = Me.FavoriteCheckBoxesPanel.Children.OfType(Of CheckBox)().Where(Function(box) box.IsChecked.GetValueOrDefault()).[Select](Function(box) CInt(box.Tag?.ToString().ToInt())).ToArray()
-        Dim n2 = Me.IgnoreCheckBoxesPanel.Children.OfType(Of CheckBox)().Where(Function(box) box.IsChecked.GetValueOrDefault()).[Select](Function(box) CInt(box.Tag?.ToString().ToInt())).ToArray()
+        Dim favoriteTypes = Me.FavoriteCheckBoxesPanel.Children.OfType(Of CheckBox)().Where(Function(box) box.IsChecked.GetValueOrDefault()).[Select](Function(box) CInt(box.Tag?.ToString().ToInt())).ToArray()
+        Dim ignoredTypes = Me.IgnoreCheckBoxesPanel.Children.OfType(Of CheckBox)().Where(Function(box) box.IsChecked.GetValueOrDefault()).[Select](Function(box) CInt(box.Tag?.ToString().ToInt())).ToArray()
 
         If nt Is Nothing Then
             nt = New NoticeSettings() With {.Id = Key}
             ' A person not in the user cache and not given as a UserSelect is stored without a name.
-            nt.first_name = u?.first_name
-            nt.last_name = u?.last_name
-            nt.photo = u?.photo
+            nt.first_name = contact?.first_name
+            nt.last_name = contact?.last_name
+            nt.photo = contact?.photo
         End If
 
         ' The box codes are kept only while their section is on; otherwise the array is stored as
         ' Nothing.
-        nt.ActiveNotifications = If(FavoriteCheckBox.IsChecked.GetValueOrDefault(), n, Nothing)
+        nt.ActiveNotifications = If(FavoriteCheckBox.IsChecked.GetValueOrDefault(), favoriteTypes, Nothing)
         nt.Favorite = FavoriteCheckBox.IsChecked.Value
-        nt.NotActiveNotifications = If(IgnoreCheckBox.IsChecked.GetValueOrDefault(), n2, Nothing)
+        nt.NotActiveNotifications = If(IgnoreCheckBox.IsChecked.GetValueOrDefault(), ignoredTypes, Nothing)
         nt.Ignore = IgnoreCheckBox.IsChecked.Value
 
         If updateNt Is Nothing Then
