@@ -34,5 +34,5 @@ Public Class ImageScreen
         Me.Primary = screen.Primary
         Me.DeviceName = screen.DeviceName
     End Sub
-    Public Event PropertyChanged(o As Object, obj As PropertyChangedEventArgs) Implements INotifyPropertyChanged.PropertyChanged
+    Public Event PropertyChanged(sender As Object, e As PropertyChangedEventArgs) Implements INotifyPropertyChanged.PropertyChanged
 End Class

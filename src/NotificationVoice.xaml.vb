@@ -35,9 +35,9 @@ Public NotInheritable Class NotificationVoice
                     Exit For
                 End If
             Next
-        Catch ee As Exception
-            ErrorTextBlock.Text = ee.Message
-            MetricaManager.ReportError(ee.Message, ee)
+        Catch ex As Exception
+            ErrorTextBlock.Text = ex.Message
+            MetricaManager.ReportError(ex.Message, ex)
         End Try
 
         ' This runs even after a caught failure. Setting SelectedIndex raises SelectionChanged,
