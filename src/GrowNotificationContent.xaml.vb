@@ -30,7 +30,7 @@ Partial Public Class GrowNotificationContent
             Dim name = TryCast(btn.ContextMenu.Items(0), TextBlock)
             name.Text = ((New Converter.ConverterNameGet).Convert(notify.UserId, GetType(String), Nothing, Nothing)).ToString
             ' Opening the menu sets IsPinned on the notification.
-            DirectCast(btn.Tag, GrowlNotification).IsPinned = True
+            notify.IsPinned = True
             ' The menu handlers read the notification from the menu's Tag.
             btn.ContextMenu.Tag = notify
         End If

@@ -31,7 +31,7 @@ Public Class GrowlNotifications
             Dim tbName = TryCast(btn.ContextMenu.Items(0), TextBlock)
             tbName.Text = New ConverterNameGet().Convert(notification.UserId, GetType(String), Nothing, Nothing).ToString()
             ' The notification is pinned while its settings menu is in use.
-            TryCast(btn.Tag, GrowlNotification).IsPinned = True
+            notification.IsPinned = True
             btn.ContextMenu.Tag = notification
         End If
 
