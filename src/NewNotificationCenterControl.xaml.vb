@@ -33,9 +33,8 @@ Partial Public NotInheritable Class NewNotificationCenterControl
     ''' Runs on every navigation to the page, so the list is reloaded each time.
     ''' </summary>
     Public Async Sub OnNavigatedTo(e As NavigationEventArgs) Implements IContent.OnNavigatedTo
-        Dim lb As System.Windows.Controls.ListBox = ListBox1
         ' After the await, execution resumes on the UI thread, so setting ItemsSource there is
         ' allowed. The new result replaces any earlier items.
-        lb.ItemsSource = Await ApiClient.CurrentClient.Notifications.Get("")
+        ListBox1.ItemsSource = Await ApiClient.CurrentClient.Notifications.Get("")
     End Sub
 End Class

@@ -63,8 +63,7 @@ Public Class UpdateInformation
 
     Public ReadOnly Property LocalAppVersion() As String
         Get
-            Dim inst As Version = DeploymentManager.RawVersion
-            Return inst.ToString()
+            Return DeploymentManager.RawVersion.ToString()
         End Get
 
     End Property
