@@ -40,9 +40,9 @@ Public Class MetricaManager
         ' Debug builds write to a separate MetricaDebug folder, so their data stays apart from
         ' release data.
         If MicroVKConst.IsDebug Then
-            metricaFolder = Path.Combine(Path.Combine(local, "MicroVK"), $"MetricaDebug{""}")
+            metricaFolder = Path.Combine(Path.Combine(local, "MicroVK"), "MetricaDebug")
         Else
-            metricaFolder = Path.Combine(Path.Combine(local, "MicroVK"), $"Metrica{""}")
+            metricaFolder = Path.Combine(Path.Combine(local, "MicroVK"), "Metrica")
         End If
 
         If Not Directory.Exists(metricaFolder) Then Directory.CreateDirectory(metricaFolder)
