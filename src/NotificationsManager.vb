@@ -127,7 +127,7 @@ Public Class NotificationsManager
 
             ' For type 3, Notification30 hides it while the app window is active. Notification31
             ' shows it only for the dialog currently open.
-            If notification.type = 3 AndAlso Notify Then
+            If notification.type = NotificationType.MessageDelete AndAlso Notify Then
                 If My.Settings.Notification30 AndAlso IsWindowsNotActive() = False Then
                     Notify = False
                 End If
@@ -173,7 +173,7 @@ Public Class NotificationsManager
                                 ' This replaces the friend's earlier type 61 pop-up. Exit For is
                                 ' needed because removing from the collection would break the For
                                 ' Each.
-                                If vkNotification.user_id = notification.user_id AndAlso vkNotification.type = 61 Then
+                                If vkNotification.user_id = notification.user_id AndAlso vkNotification.type = NotificationType.LoadFriendsCount Then
                                     RemoveNotification(n)
                                     Exit For
                                 End If
