@@ -33,8 +33,8 @@ Namespace Api
                 {"message", message.UrlEncode()},
                 {"reply_to_comment", reply_to_comment.ToEmptyStringIfZero()},
                 {"attachments", attachments},
-                {"sticker_id", CStr(sticker_id)},
-                {"from_group", CStr(from_group)}
+                {"sticker_id", sticker_id},
+                {"from_group", from_group}
                                                                                         }, False, 0).ConfigureAwait(False)
 
         End Function
@@ -46,13 +46,13 @@ Namespace Api
             Return Await MicroVkApi.GetResponse(Of ExVKList(Of ApiTypes.wall_post))("wall.get", {
                 {"count", "100"},
                 {"extended", "1"},
-                {"owner_id", CStr(owner_id)}
+                {"owner_id", owner_id}
                                                                                                 }, False, 0).ConfigureAwait(False)
         End Function
 
         Public Async Function GetById(posts As String) As Task(Of List(Of ApiTypes.wall_post))
             Dim res = Await MicroVkApi.GetResponse(Of ExVKList(Of ApiTypes.wall_post))("wall.getById", {
-                {"posts", CStr(posts)},
+                {"posts", posts},
                 {"extended", "1"}
                                                                                     }, False, 0).ConfigureAwait(False)
             ' A missing response gives Nothing, not an empty list.
@@ -79,8 +79,8 @@ Namespace Api
         ''' </summary>
         Public Async Function GetComments(owner_id As String, post_id As String, Optional offset As Int32 = 0, Optional start_comment_id As Int32 = 0, Optional count As Integer = 50) As Task(Of List(Of ApiTypes.comment))
             Dim res = Await MicroVkApi.GetResponse(Of ExVKList(Of ApiTypes.comment))("wall.getComments", {
-                {"owner_id", CStr(owner_id)},
-                {"post_id", CStr(post_id)},
+                {"owner_id", owner_id},
+                {"post_id", post_id},
                 {"offset", offset.ToEmptyStringIfZero()},
                 {"start_comment_id", start_comment_id.ToEmptyStringIfZero()},
                 {"extended", "1"},
@@ -95,7 +95,7 @@ Namespace Api
         Public Async Function Post(message As String, attachments As String) As Task(Of WallPostResponse)
             Return Await MicroVkApi.GetResponse(Of WallPostResponse)("wall.post", {
                 {"message", message.UrlEncode()},
-                {"attachments", CStr(attachments)}
+                {"attachments", attachments}
                                                                          }, False, 0).ConfigureAwait(False)
         End Function
 
