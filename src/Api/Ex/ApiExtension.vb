@@ -98,7 +98,7 @@ Retry:
                 token = "YOUR_SERVICE_TOKEN"
             End If
 
-            Dim data = String.Format("{0}&lang={1}&v={2}&access_token={3}", parameters, ApiClient.Lang, "5.80", token)
+            Dim data = String.Format("{0}&lang={1}&v={2}&access_token={3}", parameters, ApiClient.Lang, MicroVKConst.ApiVersion, token)
 
             Try
                 responseText = Await client.UploadStringTaskAsync(url, data)
