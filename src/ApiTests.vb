@@ -104,14 +104,14 @@ Public Class conversation_with_message
 
     Public Property user As user
         Get
-            Return _user1
+            Return _user
         End Get
         Set(ByVal Value As user)
-            Me._user1 = Value
+            Me._user = Value
             OnPropertyChanged("user")
         End Set
     End Property
-    Dim _user1 As user
+    Dim _user As user
     Public Property verified As Boolean
     Public Property conversation As Api.conversation
     Public Property last_message As message

@@ -9,7 +9,7 @@ Friend Class UploadFileInfo
 
     Public Property Path As String
 
-    Private _title1 As String
+    Private _name As String
 
     ''' <summary>
     ''' Only Name and ProgressValue raise change notifications; bound views won't see later changes
@@ -17,10 +17,10 @@ Friend Class UploadFileInfo
     ''' </summary>
     Public Property Name As String
         Get
-            Return If(_title1, IO.Path.GetFileName(Path))
+            Return If(_name, IO.Path.GetFileName(Path))
         End Get
         Set(value As String)
-            _title1 = value
+            _name = value
             OnPropertyChanged(NameOf(Name))
         End Set
     End Property

@@ -47,14 +47,14 @@ Public Class vk_list
     Public Property items As ObjectModel.ObservableCollection(Of message)
     Public Property conversations() As Api.conversation()
         Get
-            Return _conversations1
+            Return _conversations
         End Get
         Set(ByVal Value As Api.conversation())
-            Me._conversations1 = Value
+            Me._conversations = Value
             conversation = Value.FirstOrDefault
         End Set
     End Property
-    Dim _conversations1 As Api.conversation()
+    Dim _conversations As Api.conversation()
     Public Property conversation As Api.conversation
     Public Property profiles() As user()
     Public Property groups() As group()

@@ -18,14 +18,14 @@ Namespace ApiTypes
         ''' set directly, so no change event fires during construction.
         ''' </summary>
         Public Sub New()
-            _isSuccessfulSending1 = True
+            _isSuccessfulSending = True
         End Sub
 
-        Private _isSuccessfulSending1 As Boolean
+        Private _isSuccessfulSending As Boolean
 
         Private _readState As Boolean
-        Private _isError1 As Boolean
-        Private _isSend1 As Boolean
+        Private _isError As Boolean
+        Private _isSend As Boolean
 
 
         ''' <summary>
@@ -34,14 +34,14 @@ Namespace ApiTypes
         ''' <returns></returns>
         Public Property id As Integer
             Get
-                Return _id1
+                Return _id
             End Get
             Set(value As Integer)
                 ' Every id assignment, including ApplyServerUpdate, can only raise the shared
                 ' MaxMsgId and never lowers it. ApiClient.CurrentClient must exist before any
                 ' message id is set.
                 If ApiClient.CurrentClient.LongPollServerParser.MaxMsgId < value Then ApiClient.CurrentClient.LongPollServerParser.MaxMsgId = value
-                _id1 = value
+                _id = value
             End Set
         End Property
 
@@ -72,10 +72,10 @@ Namespace ApiTypes
         Property random_id As Integer
         Property important As Boolean
             Get
-                Return _important1
+                Return _important
             End Get
             Set(value As Boolean)
-                _important1 = value
+                _important = value
                 OnPropertyChanged("important")
             End Set
         End Property
@@ -125,10 +125,10 @@ Namespace ApiTypes
         Property emoji As Boolean
         Property IsSend As Boolean
             Get
-                Return _isSend1
+                Return _isSend
             End Get
             Set(value As Boolean)
-                _isSend1 = value
+                _isSend = value
                 OnPropertyChanged("IsSend")
             End Set
         End Property
@@ -145,20 +145,20 @@ Namespace ApiTypes
 
         Property IsSuccessfulSending As Boolean
             Get
-                Return _isSuccessfulSending1
+                Return _isSuccessfulSending
             End Get
             Set(value As Boolean)
-                _isSuccessfulSending1 = value
+                _isSuccessfulSending = value
                 OnPropertyChanged("IsSuccessfulSending")
             End Set
         End Property
 
         Property IsError As Boolean
             Get
-                Return _isError1
+                Return _isError
             End Get
             Set(value As Boolean)
-                _isError1 = value
+                _isError = value
                 OnPropertyChanged("IsError")
             End Set
         End Property
@@ -177,8 +177,8 @@ Namespace ApiTypes
             End Get
         End Property
 
-        Private _id1 As Integer
-        Private _important1 As Boolean
+        Private _id As Integer
+        Private _important As Boolean
         Public ShowFullName As Boolean
 
         Private _text As String

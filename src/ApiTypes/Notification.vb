@@ -41,11 +41,11 @@ End Class
 
 Public Class Notification
 
-    Private _type1 As NotificationType
+    Private _type As NotificationType
 
     Public Property type As NotificationType
         Get
-            Return _type1
+            Return _type
         End Get
         Set(value As NotificationType)
             ' Only mention_comments has a side effect; every other type is just stored. Setting
@@ -88,7 +88,7 @@ Public Class Notification
             End Select
             ' The new type is stored only after the conversion, so a failed conversion leaves the
             ' previous type in place.
-            _type1 = value
+            _type = value
         End Set
     End Property
 

@@ -8,17 +8,17 @@ Namespace ApiTypes
         Property deactivated As String
         Property first_name As String
         Property last_name As String
-        Private _photo1 As String
+        Private _photo As String
 
         Property photo As String
             Get
                 ' Falls back to photo_50 and stores it. Once a non-empty value is stored, later
                 ' photo_50 changes are not seen.
-                If _photo1.IsNullOrEmpty Then _photo1 = photo_50
-                Return _photo1
+                If _photo.IsNullOrEmpty Then _photo = photo_50
+                Return _photo
             End Get
             Set(value As String)
-                _photo1 = value
+                _photo = value
             End Set
         End Property
 

@@ -31,13 +31,13 @@ Public Class UserSelect
     Public Property first_name As String
     Public Property last_name As String
     Public Property photo_50 As String
-    Private _selected1 As Boolean
+    Private _isSelected As Boolean
     Public Property IsSelected As Boolean
         Get
-            Return _selected1
+            Return _isSelected
         End Get
         Set(value As Boolean)
-            _selected1 = value
+            _isSelected = value
             OnPropertyChanged("IsSelected")
         End Set
     End Property

@@ -101,29 +101,29 @@ End Class
 ''' </summary>
 Public Class ExtAudio
     Inherits NotifyPropertyChanged
-    Private _value1 As Double
+    Private _value As Double
     ''' <summary>
     ''' No range check: values below zero or above Maximum are stored as given.
     ''' </summary>
     Public Property Value As Double
         Get
-            Return _value1
+            Return _value
         End Get
         Set(value As Double)
-            _value1 = value
+            _value = value
             ' The name passed must match the property name exactly, or bound controls will not
             ' refresh.
             OnPropertyChanged("Value")
         End Set
     End Property
 
-    Private _max1 As Double = 100
+    Private _maximum As Double = 100
     Public Property Maximum As Double
         Get
-            Return _max1
+            Return _maximum
         End Get
         Set(value As Double)
-            _max1 = value
+            _maximum = value
             OnPropertyChanged("Maximum")
         End Set
     End Property

@@ -6,27 +6,27 @@ Namespace ApiTypes
 ''' </summary>
 Public Class lastActivity
     Inherits NotifyPropertyChanged
-    Private _online1 As Boolean
+    Private _online As Boolean
     Public Property online As Boolean
         Get
-            Return _online1
+            Return _online
         End Get
         Set(value As Boolean)
-            _online1 = value
+            _online = value
             OnPropertyChanged("online")
 
         End Set
     End Property
-    Private _time1 As String
+    Private _time As String
     ''' <summary>
     ''' Kept as a string and shown as received; nothing here parses it.
     ''' </summary>
     Public Property time As String
         Get
-            Return _time1
+            Return _time
         End Get
         Set(value As String)
-            _time1 = value
+            _time = value
             OnPropertyChanged("time")
         End Set
     End Property

@@ -2,17 +2,17 @@ Namespace ApiTypes
 Class radio
     Inherits audio
 
-    Private _name1 As String
+    Private _name As String
 
     ''' <summary>
     ''' Setting name also overwrites the inherited title, so both always hold the same text.
     ''' </summary>
     Public Property name As String
         Get
-            Return _name1
+            Return _name
         End Get
         Set(value As String)
-            _name1 = value
+            _name = value
             title = value
         End Set
     End Property

@@ -34,17 +34,17 @@ Public Class wall_post
 
     Public Property friends As VKList(Of vk_list_user_uid)
 
-    Private _date1 As String
+    Private _date As String
 
     Public Property [date] As String
         Get
             ' The stored text must be Unix seconds. The getter returns a formatted local time, so
             ' reading and writing back does not round-trip.
-            Dim d = System.DateTimeOffset.FromUnixTimeSeconds(CInt(_date1)).DateTime.ToLocalTime
+            Dim d = System.DateTimeOffset.FromUnixTimeSeconds(CInt(_date)).DateTime.ToLocalTime
             Return d.ToString("d MMM HH:mm")
         End Get
         Set(value As String)
-            _date1 = value
+            _date = value
         End Set
     End Property
 
