@@ -96,14 +96,14 @@ Namespace Api.Ex
 
 #Region "News"
 
-        Public Shared Sub ProcessingWallPosts(wall_posts As List(Of wall_post), Optional p As user() = Nothing, Optional g As group() = Nothing)
+        Public Shared Sub ProcessingWallPosts(wall_posts As List(Of wall_post), Optional profiles As user() = Nothing, Optional groups As group() = Nothing)
             Dim usersDict As New Dictionary(Of Integer, user)
             Dim groupsDict As New Dictionary(Of Integer, group)
 
             ' The arrays seed the dictionaries, then each post's from data is added. Indexer
             ' assignment replaces an existing entry with the same id rather than throwing.
-            If p IsNot Nothing Then usersDict = p.ToDictionary(Function(user) user.id)
-            If g IsNot Nothing Then groupsDict = g.ToDictionary(Function(group) group.id)
+            If profiles IsNot Nothing Then usersDict = profiles.ToDictionary(Function(user) user.id)
+            If groups IsNot Nothing Then groupsDict = groups.ToDictionary(Function(group) group.id)
 
             For Each post_item In wall_posts
                 If post_item.from IsNot Nothing Then
@@ -168,15 +168,15 @@ Namespace Api.Ex
         ''' <summary>
         ''' Does nothing without a conversation, so read_state keeps its prior value.
         ''' </summary>
-        Private Shared Sub ProcessingReadState(item As message, conversations As conversation)
-            If conversations IsNot Nothing Then
+        Private Shared Sub ProcessingReadState(item As message, conversation As conversation)
+            If conversation IsNot Nothing Then
                 If item.out Then
                     ' A message counts as read when the conversation's read pointer has reached
                     ' its id. For example, out_read 120 marks outgoing message 118 read and 121
                     ' unread.
-                    item.read_state = conversations.out_read >= item.id
+                    item.read_state = conversation.out_read >= item.id
                 Else
-                    item.read_state = conversations.in_read >= item.id
+                    item.read_state = conversation.in_read >= item.id
                 End If
             End If
         End Sub
@@ -325,17 +325,17 @@ Namespace Api.Ex
                 ' checks below already see them.
                 UserManager.AddUsersAndGroups(result)
 
-                Dim attachments As New List(Of attachment), replys_message As New List(Of message)
+                Dim attachments As New List(Of attachment), forwardedMessages As New List(Of message)
 
                 For Each item In result.items
                     If item.attachments IsNot Nothing Then item.attachments.ForEach(Sub(attachment) AttachmentsDescendants(attachment, attachments))
-                    If item.fwd_messages IsNot Nothing Then item.fwd_messages.ForEach(Sub(message) FwdMessagesDescendants(message, replys_message))
+                    If item.fwd_messages IsNot Nothing Then item.fwd_messages.ForEach(Sub(message) FwdMessagesDescendants(message, forwardedMessages))
 
                     ProcessingReadState(item, result.conversation)
                 Next
 
-                If replys_message.Any OrElse attachments.Any Then
-                    replys_message.ForEach(Sub(message)
+                If forwardedMessages.Any OrElse attachments.Any Then
+                    forwardedMessages.ForEach(Sub(message)
                                                If message Is Nothing Then Return
                                                message.attachments?.ForEach(Sub(attachment) AttachmentsDescendants(attachment, attachments))
                                            End Sub)
@@ -343,20 +343,20 @@ Namespace Api.Ex
                     ' Keeps only forwarded messages whose author is neither cached nor returned in
                     ' this response. Positive from_id is checked against profiles and negative
                     ' against groups by absolute id.
-                    replys_message = replys_message.Where(
+                    forwardedMessages = forwardedMessages.Where(
                         Function(message) If(message.from_id > 0,
                                    Not UserManager.Contains(message.from_id) AndAlso Not If(result.profiles?.Any(Function(user) user.id = message.from_id), False),
                                    Not UserManager.Contains(message.from_id) AndAlso Not If(result.groups?.Any(Function(group) group.id = Math.Abs(message.from_id)), False))).ToList
 
                     Dim commentFromId As String = ""
-                    Dim comments_to_town_square As List(Of comment)
+                    Dim wallReplies As List(Of comment)
 
-                    If replys_message.Any Then
+                    If forwardedMessages.Any Then
                         ' Ids are sent as one comma-separated list, for example "12,-34".
-                        commentFromId = String.Join(",", replys_message.Select(Function(message) message.from_id.ToString))
+                        commentFromId = String.Join(",", forwardedMessages.Select(Function(message) message.from_id.ToString))
                     End If
 
-                    comments_to_town_square = attachments.Where(
+                    wallReplies = attachments.Where(
                         Function(attachment)
                             If attachment.wall_reply Is Nothing Then Return False
 
@@ -365,13 +365,13 @@ Namespace Api.Ex
                                                           Not UserManager.Contains(attachment.wall_reply.from_id) AndAlso Not If(result.groups?.Any(Function(group) group.id = Math.Abs(attachment.wall_reply.from_id)), False))
                         End Function) _
                         .Select(Function(attachment) attachment.wall_reply).ToList
-                    If comments_to_town_square.Any Then
+                    If wallReplies.Any Then
                         ' A community (negative id) is no user, so only user authors go to users.get.
-                        If commentFromId.Any() AndAlso comments_to_town_square.Any(Function(comment) comment.from_id > 0) Then commentFromId &= ","
-                        commentFromId &= String.Join(",", comments_to_town_square.Where(Function(comment) comment.from_id > 0).Select(Function(comment) comment.from_id))
+                        If commentFromId.Any() AndAlso wallReplies.Any(Function(comment) comment.from_id > 0) Then commentFromId &= ","
+                        commentFromId &= String.Join(",", wallReplies.Where(Function(comment) comment.from_id > 0).Select(Function(comment) comment.from_id))
 
                         ' Wall replies whose authors had to be fetched are flagged isCompact.
-                        comments_to_town_square.ForEach(Sub(comment) comment.isCompact = True)
+                        wallReplies.ForEach(Sub(comment) comment.isCompact = True)
                     End If
 
                     ' The users request is made only when at least one id was collected.
@@ -382,10 +382,10 @@ Namespace Api.Ex
                         If users IsNot Nothing Then
                             UserManager.AddRange(users)
 
-                            If comments_to_town_square IsNot Nothing AndAlso comments_to_town_square.Any Then
+                            If wallReplies IsNot Nothing AndAlso wallReplies.Any Then
                                 ' Only the wall replies by users get names filled here. The
                                 ' forwarded messages' authors only go into the cache.
-                                ProcessingComments(comments_to_town_square.Where(Function(comment) comment.from_id > 0), users)
+                                ProcessingComments(wallReplies.Where(Function(comment) comment.from_id > 0), users)
                             End If
                         End If
                     End If
