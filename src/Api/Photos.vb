@@ -18,13 +18,13 @@ Namespace Api
         ''' Second step of a wall upload: server, photo and hash are passed unchanged from the
         ''' upload reply, and group_id is sent as given.
         ''' </summary>
-        Public Async Function SaveWallPhoto(a As ApiTypes.ResponseUploadServer, group_id As String) _
+        Public Async Function SaveWallPhoto(upload As ApiTypes.ResponseUploadServer, group_id As String) _
             As Task(Of ApiTypes.photo())
             Return Await MicroVkApi.GetResponse(Of ApiTypes.photo())("photos.saveWallPhoto",
                                                                      New String(,) _
                                                                      {
-                                                                         {"server", a.server}, {"photo", a.photo},
-                                                                         {"hash", a.hash},
+                                                                         {"server", upload.server}, {"photo", upload.photo},
+                                                                         {"hash", upload.hash},
                                                                          {"group_id", group_id}
                                                                      }, False, 0)
         End Function
@@ -45,12 +45,12 @@ Namespace Api
         ''' <summary>
         ''' Same save step as for the wall, but for message photos and without a group id.
         ''' </summary>
-        Public Async Function SaveMessagesPhoto(a As ApiTypes.ResponseUploadServer) As Task(Of ApiTypes.photo())
+        Public Async Function SaveMessagesPhoto(upload As ApiTypes.ResponseUploadServer) As Task(Of ApiTypes.photo())
             Return Await MicroVkApi.GetResponse(Of ApiTypes.photo())("photos.saveMessagesPhoto",
                                                                      New String(,) _
                                                                      {
-                                                                         {"server", a.server}, {"photo", a.photo},
-                                                                         {"hash", a.hash}
+                                                                         {"server", upload.server}, {"photo", upload.photo},
+                                                                         {"hash", upload.hash}
                                                                      }, False, 0)
         End Function
 
