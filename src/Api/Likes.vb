@@ -16,19 +16,19 @@ Public Class Likes
     Public Async Function LikeToggle(likes As ApiTypes.likes, type As Enums.LikeTypes, owner_id As Integer, item_id As Integer) As Task
         If likes IsNot Nothing Then
             If likes.user_likes Then
-                Dim ut = Await Delete(type, owner_id, item_id)
+                Dim result = Await Delete(type, owner_id, item_id)
                 ' Zero is a valid count after unliking, so only a missing or negative result
                 ' leaves likes untouched.
-                If ut IsNot Nothing AndAlso ut.likes >= 0 Then
+                If result IsNot Nothing AndAlso result.likes >= 0 Then
                     likes.user_likes = False
-                    likes.count = ut.likes
+                    likes.count = result.likes
                 End If
             Else
-                Dim ut = Await Add(type, owner_id, item_id)
+                Dim result = Await Add(type, owner_id, item_id)
                 ' After liking, the count includes this like, so only a positive count is applied.
-                If ut IsNot Nothing AndAlso ut.likes > 0 Then
+                If result IsNot Nothing AndAlso result.likes > 0 Then
                     likes.user_likes = True
-                    likes.count = ut.likes
+                    likes.count = result.likes
                 End If
             End If
         End If
