@@ -22,9 +22,7 @@ Public Class Newsfeed
 
 
     Public Async Function GetLists() As Task(Of VKList(Of NewsList))
-        Dim non = Await MicroVkApi.GetResponse(Of VKList(Of NewsList))("newsfeed.getLists", Nothing, False, 0)
-
-        Return non
+        Return Await MicroVkApi.GetResponse(Of VKList(Of NewsList))("newsfeed.getLists", Nothing, False, 0)
     End Function
 
 
