@@ -22,7 +22,7 @@ Public Class NetHelper
     ''' <summary>
     ''' The default token never cancels. A cancelled token ends the task with TaskCanceledException.
     ''' </summary>
-    Public Shared Async Function Delay(ByVal dueTime As Integer, Optional ByVal cancellationTokenSource As CancellationToken = Nothing) As Task
-        Await Task.Delay(dueTime, cancellationTokenSource)
+    Public Shared Async Function Delay(ByVal dueTime As Integer, Optional ByVal cancellationToken As CancellationToken = Nothing) As Task
+        Await Task.Delay(dueTime, cancellationToken)
     End Function
 End Class
