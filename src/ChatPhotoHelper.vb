@@ -16,9 +16,9 @@ Public Class ChatPhotoHelper
     ''' </summary>
     Public Shared ReadOnly DockProperty As DependencyProperty =
     DependencyProperty.RegisterAttached("Dock", GetType(Boolean), GetType(ChatPhotoHelper),
-    New PropertyMetadata(AddressOf OnDockTextChanged))
+    New PropertyMetadata(AddressOf OnDockChanged))
 
-    Private Shared Sub OnDockTextChanged(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+    Private Shared Sub OnDockChanged(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
 
         Dim img As System.Windows.Controls.Image = TryCast(d, System.Windows.Controls.Image)
         Dim msg As conversation_with_message = TryCast(img.ParentOfType(Of ItemsControl)()?.DataContext, conversation_with_message)
@@ -27,7 +27,7 @@ Public Class ChatPhotoHelper
         If img IsNot Nothing AndAlso msg IsNot Nothing AndAlso msg?.conversation?.chat_settings?.chat_active4?.Length > 0 Then
             ' Position of this avatar among the chat's members, found by matching the image's Tag
             ' as an integer. If it is absent, -1 matches no case and the layout is left unchanged.
-            Dim l As Integer = Array.IndexOf(msg.conversation?.chat_settings?.chat_active4, MyExtension.ToInt(img.Tag.ToString))
+            Dim index As Integer = Array.IndexOf(msg.conversation?.chat_settings?.chat_active4, MyExtension.ToInt(img.Tag.ToString))
             ' The member count picks the layout. One fills the tile. Two are 24x48 halves. Three
             ' are a left half plus two 24x24 right quarters. Four form a 2x2 grid.
             Select Case msg?.conversation?.chat_settings?.chat_active4.Length
@@ -36,7 +36,7 @@ Public Class ChatPhotoHelper
                     contant.Width = 48
                     contant.Height = 48
                 Case 2
-                    Select Case l
+                    Select Case index
                         Case 0
                             contant.Width = 24
                             contant.Height = 48
@@ -51,7 +51,7 @@ Public Class ChatPhotoHelper
                             contant.VerticalAlignment = VerticalAlignment.Stretch
                     End Select
                 Case 3
-                    Select Case l
+                    Select Case index
                         Case 0
                             ' The first member keeps the left half so the two right quarters stack
                             ' beside it.
@@ -72,7 +72,7 @@ Public Class ChatPhotoHelper
                             contant.VerticalAlignment = VerticalAlignment.Bottom
                     End Select
                 Case 4
-                    Select Case l
+                    Select Case index
                         Case 0
                             contant.Width = 24
                             contant.Height = 24
