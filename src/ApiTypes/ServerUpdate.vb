@@ -64,11 +64,11 @@ Public Class ServerUpdate
 
                     ' Attachments come as paired keys. For example, attach1_type gives the type
                     ' and attach1 gives the value.
-                    For Each i As JProperty In _raw(7).Children()
-                        Dim attachId As String = i.Name
+                    For Each field As JProperty In _raw(7).Children()
+                        Dim attachId As String = field.Name
                         If attachId Like "attach*_type" Then
                             Dim name = attachId.Replace("attach", "").Replace("_type", "")
-                            attachments.Add(New Api.Types.LPAttachment(i.Value.ToString(), _raw(7)("attach" + name).ToString()))
+                            attachments.Add(New Api.Types.LPAttachment(field.Value.ToString(), _raw(7)("attach" + name).ToString()))
                         ElseIf attachId.StartsWith("fwd_count", StringComparison.Ordinal) Then
                             fwd_count = _raw(7)("fwd_count").ToInt
                         End If
