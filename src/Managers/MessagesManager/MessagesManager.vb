@@ -184,14 +184,14 @@ Inherits VkClientBase
     End Sub
 
     Public Sub CloseDialog(Optional user_id As Integer = Nothing, Optional chat_id As Integer = Nothing)
-        Dim delete = ApiHelper.GetFragment(user_id, chat_id)
+        Dim fragment = ApiHelper.GetFragment(user_id, chat_id)
 
         ' Walks backwards so removing a tab does not shift indexes still to visit. Every matching
         ' tab is removed, not only the first.
         For i = DialogsTabControl.Items.Count - 1 To 0 Step -1
             Dim tabItem As MyTabItem = TryCast(DialogsTabControl.Items(i), MyTabItem)
 
-            If tabItem.Description = delete Then DialogsTabControl.Items.Remove(tabItem)
+            If tabItem.Description = fragment Then DialogsTabControl.Items.Remove(tabItem)
         Next
 
         Remove(user_id, chat_id)
