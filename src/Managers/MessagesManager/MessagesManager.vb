@@ -202,9 +202,8 @@ Inherits VkClientBase
 
         For i = DialogsTabControl.Items.Count - 1 To 0 Step -1
             Dim tabItem As MyTabItem = TryCast(DialogsTabControl.Items(i), MyTabItem)
-            Dim timFragment = tabItem.Description
 
-            If timFragment <> fragment Then
+            If tabItem.Description <> fragment Then
                 DialogsTabControl.Items.Remove(tabItem)
                 ' The dialog entry is removed with ids parsed back out of the tab's own fragment.
                 Remove(tabItem.Description.GetIntParameter("user_id"), tabItem.Description.GetIntParameter("chat_id"))
