@@ -123,8 +123,7 @@ Public Class MicroVKDialog
     ''' LastActivity empty and skips the online update.
     ''' </summary>
     Public Async Function ForceUpdateLastActivityAsync() As Task
-        Dim dialog = Me
-        dialog.LastActivity = Await ApiClients.ApiClient.CurrentClient.Messages.GetLastActivity(Me.UserId)
+        Me.LastActivity = Await ApiClients.ApiClient.CurrentClient.Messages.GetLastActivity(Me.UserId)
         If Me.LastActivity Is Nothing Then Return
         UserManager.UpdateOnline(Me.UserId, Me.LastActivity.online)
     End Function
