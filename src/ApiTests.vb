@@ -46,8 +46,7 @@ Public Class ApiTests
             Directory.CreateDirectory(folderPath)
         End If
         Dim cachesJson = New CacheResponse(Of T)(vkResponse, method, postString)
-        Dim serializeTask = MyJsonConvert.SerializeObjectAsync(cachesJson)
-        Dim objectResult = Await serializeTask
+        Dim objectResult = Await MyJsonConvert.SerializeObjectAsync(cachesJson)
 
         Await WriteTextAsync(Path.Combine(folderPath, fileName), objectResult)
     End Sub
