@@ -216,16 +216,16 @@ Inherits VkClientBase
     End Function
 
     Public Sub CopyMessages(messages As IEnumerable(Of ApiTypes.message))
-        Dim textM As New System.Text.StringBuilder
+        Dim clipboardText As New System.Text.StringBuilder
         For Each m In messages
             ' Each line reads "[date] name: text". Senders missing from UserManager show the
             ' unknown resource string.
-            textM.AppendFormat("[{0}] {1}: {2}", New Converter.DateConvert().Convert(m.date, Nothing, Nothing, Nothing), If(UserManager.Contains(m.from_id), UserManager.GetUser(m.from_id).full_name, My.Resources.unknown), m.text)
-            textM.AppendLine()
+            clipboardText.AppendFormat("[{0}] {1}: {2}", New Converter.DateConvert().Convert(m.date, Nothing, Nothing, Nothing), If(UserManager.Contains(m.from_id), UserManager.GetUser(m.from_id).full_name, My.Resources.unknown), m.text)
+            clipboardText.AppendLine()
         Next
         ' The WPF Clipboard must be used from an STA thread such as the UI thread.
         Clipboard.Clear()
-        Clipboard.SetDataObject(textM.ToString)
+        Clipboard.SetDataObject(clipboardText.ToString)
     End Sub
 
     Public Sub OpenDialog(Optional user_id As Integer = 0, Optional chat_id As Integer = 0, Optional start_message_id As String = "", Optional forward_messages As String = "", Optional forceCompact As Integer = Nothing)
