@@ -244,19 +244,19 @@ Namespace Api.Ex
             ' Both ids zero give peer 0, which names no dialog.
             If peerId = 0 Then Return
 
-            Dim _dialog As MessagesManager.MicroVKDialog = client.Managers.MessagesManager.GetDialogForPeerId(peerId)
-            If (_dialog IsNot Nothing) AndAlso (_dialog.items IsNot Nothing) Then
+            Dim dialog As MessagesManager.MicroVKDialog = client.Managers.MessagesManager.GetDialogForPeerId(peerId)
+            If (dialog IsNot Nothing) AndAlso (dialog.items IsNot Nothing) Then
                 ' The local counters, the tab's and the dialog list's, are zeroed even when no
                 ' request is sent below.
-                _dialog.unread = 0
+                dialog.unread = 0
                 client.Messages.ResetUnread(peerId)
 
                 Dim tempUnread As Integer = 0
                 ' Walks back from the last item and stops at the first read or outgoing message.
                 ' tempUnread ends as the id at the lowest index of that trailing unread incoming
                 ' run.
-                For i As Integer = _dialog.items.Count - 1 To 0 Step -1
-                    Dim cmsg = _dialog.items(i)
+                For i As Integer = dialog.items.Count - 1 To 0 Step -1
+                    Dim cmsg = dialog.items(i)
                     If (Not cmsg.read_state) AndAlso (Not cmsg.out) Then
                         tempUnread = cmsg.id
                     Else
