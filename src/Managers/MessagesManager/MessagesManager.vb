@@ -123,8 +123,7 @@ Public Class MicroVKDialog
     ''' LastActivity empty and skips the online update.
     ''' </summary>
     Public Async Function ForceUpdateLastActivityAsync() As Task
-        Dim dialog = Me
-        dialog.LastActivity = Await ApiClients.ApiClient.CurrentClient.Messages.GetLastActivity(Me.UserId)
+        Me.LastActivity = Await ApiClients.ApiClient.CurrentClient.Messages.GetLastActivity(Me.UserId)
         If Me.LastActivity Is Nothing Then Return
         UserManager.UpdateOnline(Me.UserId, Me.LastActivity.online)
     End Function
@@ -184,14 +183,14 @@ Inherits VkClientBase
     End Sub
 
     Public Sub CloseDialog(Optional user_id As Integer = Nothing, Optional chat_id As Integer = Nothing)
-        Dim delete = ApiHelper.GetFragment(user_id, chat_id)
+        Dim fragment = ApiHelper.GetFragment(user_id, chat_id)
 
         ' Walks backwards so removing a tab does not shift indexes still to visit. Every matching
         ' tab is removed, not only the first.
         For i = DialogsTabControl.Items.Count - 1 To 0 Step -1
             Dim tabItem As MyTabItem = TryCast(DialogsTabControl.Items(i), MyTabItem)
 
-            If tabItem.Description = delete Then DialogsTabControl.Items.Remove(tabItem)
+            If tabItem.Description = fragment Then DialogsTabControl.Items.Remove(tabItem)
         Next
 
         Remove(user_id, chat_id)
@@ -202,9 +201,8 @@ Inherits VkClientBase
 
         For i = DialogsTabControl.Items.Count - 1 To 0 Step -1
             Dim tabItem As MyTabItem = TryCast(DialogsTabControl.Items(i), MyTabItem)
-            Dim timFragment = tabItem.Description
 
-            If timFragment <> fragment Then
+            If tabItem.Description <> fragment Then
                 DialogsTabControl.Items.Remove(tabItem)
                 ' The dialog entry is removed with ids parsed back out of the tab's own fragment.
                 Remove(tabItem.Description.GetIntParameter("user_id"), tabItem.Description.GetIntParameter("chat_id"))
@@ -218,16 +216,16 @@ Inherits VkClientBase
     End Function
 
     Public Sub CopyMessages(messages As IEnumerable(Of ApiTypes.message))
-        Dim textM As New System.Text.StringBuilder
+        Dim clipboardText As New System.Text.StringBuilder
         For Each m In messages
             ' Each line reads "[date] name: text". Senders missing from UserManager show the
             ' unknown resource string.
-            textM.AppendFormat("[{0}] {1}: {2}", New Converter.DateConvert().Convert(m.date, Nothing, Nothing, Nothing), If(UserManager.Contains(m.from_id), UserManager.GetUser(m.from_id).full_name, My.Resources.unknown), m.text)
-            textM.AppendLine()
+            clipboardText.AppendFormat("[{0}] {1}: {2}", New Converter.DateConvert().Convert(m.date, Nothing, Nothing, Nothing), If(UserManager.Contains(m.from_id), UserManager.GetUser(m.from_id).full_name, My.Resources.unknown), m.text)
+            clipboardText.AppendLine()
         Next
         ' The WPF Clipboard must be used from an STA thread such as the UI thread.
         Clipboard.Clear()
-        Clipboard.SetDataObject(textM.ToString)
+        Clipboard.SetDataObject(clipboardText.ToString)
     End Sub
 
     Public Sub OpenDialog(Optional user_id As Integer = 0, Optional chat_id As Integer = 0, Optional start_message_id As String = "", Optional forward_messages As String = "", Optional forceCompact As Integer = Nothing)
