@@ -55,23 +55,7 @@ Public Class MessagesTests
     End Function
 
     <Fact>
-    Public Async Function AWallReplyWithNoForwardsGetsItsAuthor() As Task
-        Using server As New VkServer
-            server.Answer("messages.getHistory", "{""response"":{""count"":1,""items"":[" &
-                "{""id"":12,""from_id"":401,""peer_id"":401,""attachments"":[{""type"":""wall_reply"",""wall_reply"":{""id"":3,""from_id"":778,""text"":""ответ""}}]}]," &
-                """profiles"":[{""id"":401,""first_name"":""Ира"",""last_name"":""Ко""}]}}")
-            server.Answer("users.get", "{""response"":[{""id"":778,""first_name"":""Ева"",""last_name"":""Ум""}]}")
-
-            Dim reply = (Await ApiClient.CurrentClient.Messages.GetHistory(401)).items(0).attachments(0).wall_reply
-
-            Assert.Equal("778", server.Form("users.get")("user_ids"))
-            Assert.Equal("Ева Ум", reply.from_name)
-            Assert.True(reply.isCompact)
-        End Using
-    End Function
-
-    <Fact>
-    Public Async Function ACommunityWallReplyIsNotAskedOfUsersGet() As Task
+    Public Async Function WallRepliesWithNoForwardsGetTheirUserAuthorsAndNoCommunityIsAskedOfUsersGet() As Task
         Using server As New VkServer
             server.Answer("messages.getHistory", "{""response"":{""count"":1,""items"":[" &
                 "{""id"":14,""from_id"":403,""peer_id"":403,""attachments"":[{""type"":""wall_reply"",""wall_reply"":{""id"":4,""from_id"":781,""text"":""да""}}," &
@@ -82,6 +66,7 @@ Public Class MessagesTests
 
             Assert.Equal("781", server.Form("users.get")("user_ids"))
             Assert.Equal("Ян Бо", attachments(0).wall_reply.from_name)
+            Assert.True(attachments(0).wall_reply.isCompact)
         End Using
     End Function
 
